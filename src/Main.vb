@@ -62,6 +62,41 @@ Friend Module Main
         Dim dblWhen As Double 'time if set at time (local time)
         Dim intWhen As Short 'when to check criterion: 0=daily, 1=at local time, 2= at sunset, 3=darkness
     End Structure
+    Enum udtWhen 'CriterionOptions.intWhen, in the order of frmCriterion's cboWhen
+        udtBefore = 0
+        udtAt = 1
+        udtWhenMoonDown = 2
+        udtWhenMoonSet = 3
+    End Enum
+    Enum udtDarkness 'CriterionOptions.intDarkness, in the order of cboDarkness
+        udtDark = 0
+        udtMuchDark = 1
+        udtAstr = 2
+        udtSkyBr = 3
+    End Enum
+    Enum udtTermTo 'CriterionOptions.intMeasTo, in the order of cboMoonPart
+        udtGeoCentre = 0
+        udtGeoLimb = 1
+        udtGeoPhase = 2
+    End Enum
+    Enum udtBrightness 'CriterionOptions.intBrightness, in the order of cboMoonBright
+        udtPhaseAngle = 0
+        udtEclElong = 1
+        udtRAElong = 2
+        udtOverlap = 3
+        udtRelIllum = 4
+        udtAppIllum = 5
+        udtBr = 6
+    End Enum
+    Enum udtTermFrom 'CriterionOptions.intMeasFrom, in the order of cboFrom
+        udtGeoSurf = 0
+        udtGeoCentre = 1
+        udtTopoSurf = 2
+        udtTopoBottom = 3
+    End Enum
+    Enum LunaError 'added to vbObjectError
+        FileFormat = 1
+    End Enum
     Structure CountryState
         Dim strCountryState() As String
         Dim intNTZ As Short 'number of time zone changes
@@ -314,6 +349,8 @@ Friend Module Main
     ''' </summary>
     Public Const RADCON As Double = 57.2957795130823#
     Public Const TwoPi As Double = 6.28318530717959
+    Public Const DEG180 As Double = 180.0#
+    Public Const DEG360 As Double = 360.0#
     Public Const SQRT2 As Double = 1.4142135623731
 
     Public Const TMin As Short = -162
@@ -399,6 +436,107 @@ Friend Module Main
     Public Const intNListfrmGraphResize As Integer = 1
     Public Const intListclsSunBase As Integer = 1294
     Public strTexts() As String
+    ' Finger codes of clsMoon.Fingers, in the current language
+    Public ReadOnly Property gstrTxt_none As String
+        Get
+            Return strTexts(intListclsMoonFingersBase + intLanguage)
+        End Get
+    End Property
+    Public ReadOnly Property gstrTxt_4 As String
+        Get
+            Return strTexts(intListclsMoonFingersBase + 1 * intNLanguages + intLanguage)
+        End Get
+    End Property
+    Public ReadOnly Property gstrTxt_5 As String
+        Get
+            Return strTexts(intListclsMoonFingersBase + 2 * intNLanguages + intLanguage)
+        End Get
+    End Property
+    Public ReadOnly Property gstrTxt_6 As String
+        Get
+            Return strTexts(intListclsMoonFingersBase + 3 * intNLanguages + intLanguage)
+        End Get
+    End Property
+    Public ReadOnly Property gstrTxt_7 As String
+        Get
+            Return strTexts(intListclsMoonFingersBase + 4 * intNLanguages + intLanguage)
+        End Get
+    End Property
+    Public ReadOnly Property gstrTxt_8 As String
+        Get
+            Return strTexts(intListclsMoonFingersBase + 5 * intNLanguages + intLanguage)
+        End Get
+    End Property
+    Public ReadOnly Property gstrTxt_9 As String
+        Get
+            Return strTexts(intListclsMoonFingersBase + 6 * intNLanguages + intLanguage)
+        End Get
+    End Property
+    Public ReadOnly Property gstrTxt_10 As String
+        Get
+            Return strTexts(intListclsMoonFingersBase + 7 * intNLanguages + intLanguage)
+        End Get
+    End Property
+    Public ReadOnly Property gstrTxt_11 As String
+        Get
+            Return strTexts(intListclsMoonFingersBase + 8 * intNLanguages + intLanguage)
+        End Get
+    End Property
+    Public ReadOnly Property gstrTxt_12 As String
+        Get
+            Return strTexts(intListclsMoonFingersBase + 9 * intNLanguages + intLanguage)
+        End Get
+    End Property
+    Public ReadOnly Property gstrTxt_13 As String
+        Get
+            Return strTexts(intListclsMoonFingersBase + 10 * intNLanguages + intLanguage)
+        End Get
+    End Property
+    Public ReadOnly Property gstrTxt_14 As String
+        Get
+            Return strTexts(intListclsMoonFingersBase + 11 * intNLanguages + intLanguage)
+        End Get
+    End Property
+    Public ReadOnly Property gstrTxt_15 As String
+        Get
+            Return strTexts(intListclsMoonFingersBase + 12 * intNLanguages + intLanguage)
+        End Get
+    End Property
+    Public ReadOnly Property gstrTxt_16 As String
+        Get
+            Return strTexts(intListclsMoonFingersBase + 13 * intNLanguages + intLanguage)
+        End Get
+    End Property
+    Public ReadOnly Property gstrTxt_17 As String
+        Get
+            Return strTexts(intListclsMoonFingersBase + 14 * intNLanguages + intLanguage)
+        End Get
+    End Property
+    Public ReadOnly Property gstrTxt_18 As String
+        Get
+            Return strTexts(intListclsMoonFingersBase + 15 * intNLanguages + intLanguage)
+        End Get
+    End Property
+    Public ReadOnly Property gstrTxt_19 As String
+        Get
+            Return strTexts(intListclsMoonFingersBase + 16 * intNLanguages + intLanguage)
+        End Get
+    End Property
+    Public ReadOnly Property gstrTxt_20 As String
+        Get
+            Return strTexts(intListclsMoonFingersBase + 17 * intNLanguages + intLanguage)
+        End Get
+    End Property
+    Public ReadOnly Property gstrTxt_21 As String
+        Get
+            Return strTexts(intListclsMoonFingersBase + 18 * intNLanguages + intLanguage)
+        End Get
+    End Property
+    Public ReadOnly Property gstrTxt_22 As String
+        Get
+            Return strTexts(intListclsMoonFingersBase + 19 * intNLanguages + intLanguage)
+        End Get
+    End Property
     Public intNTexts As Integer
     Public udtCriterion As CriterionOptions
     Public udtAnalyze As AnalyzeOptions

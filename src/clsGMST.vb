@@ -50,9 +50,9 @@ Friend Class clsGMST
         If udtTime.blnSecondTime Then FromGMST += dblSidSolDaysPerMeanSolarDay
 
         ' Times beyond one day are not valid for date types before DNSixth
-        If FromGMST > 1 And enmType < DateType.DNSixth Then
+        If FromGMST > 1 And enmType < DateType.Hebrew Then
             blnValid = False
-        ElseIf Not (enmType < DateType.DNSixth) Then
+        ElseIf Not (enmType < DateType.Hebrew) Then
             objHebrew.AdjustTime(Int(dblDate), FromGMST, blnValid, udtTime.blnSecondTime)
         End If
 

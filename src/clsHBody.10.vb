@@ -58,14 +58,14 @@ Partial Friend Class clsHBody
 					' one day of the window midpoint.
 					Do While dblNoon > CDbl((dblTMin + dblTMax) / 2) + 1
 						i = i - 1
-						RiseSet("Sun", lngDate + i, blnEven, dblNoon, , NSStatic, NSFudge, blnValid)
+						RiseSet("Sun", lngDate + i, blnEven, dblNoon, False, NSStatic, NSFudge, blnValid)
 						If Not blnValid Then
 							Exit Function
 						End If
 					Loop 
 					Do While dblNoon < CDbl((dblTMin + dblTMax) / 2) - 1
 						i = i + 1
-						RiseSet("Sun", lngDate + i, blnEven, dblNoon, , NSStatic, NSFudge, blnValid)
+						RiseSet("Sun", lngDate + i, blnEven, dblNoon, False, NSStatic, NSFudge, blnValid)
 						If Not blnValid Then
 							Exit Function
 						End If
@@ -85,20 +85,20 @@ Partial Friend Class clsHBody
 						Exit Function
 					End If
 					If HB1.AltTopo < 3 Then
-						RiseSet(strHBody, lngDate + i, blnEven, THB(2), , NSStatic, NSFudge, blnValid, 3)
+						RiseSet(strHBody, lngDate + i, blnEven, THB(2), False, NSStatic, NSFudge, blnValid, 3)
 						If Not blnValid Then
 							Exit Function
 						End If
 						Do While THB(2) > dblTMax
 							i = i - 1
-							RiseSet(strHBody, lngDate + i, blnEven, THB(2), , NSStatic, NSFudge, blnValid, 3)
+							RiseSet(strHBody, lngDate + i, blnEven, THB(2), False, NSStatic, NSFudge, blnValid, 3)
 							If Not blnValid Then
 								Exit Function
 							End If
 						Loop 
 						Do While THB(2) < dblTMin
 							i = i + 1
-							RiseSet(strHBody, lngDate + i, blnEven, THB(2), , NSStatic, NSFudge, blnValid, 3)
+							RiseSet(strHBody, lngDate + i, blnEven, THB(2), False, NSStatic, NSFudge, blnValid, 3)
 							If Not blnValid Then
 								Exit Function
 							End If

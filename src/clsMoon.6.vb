@@ -353,7 +353,7 @@ Partial Friend Class clsMoon
             If blnSelect And (udtAnalyze.intCriterion = 4 Or udtAnalyze.intCriterion = 5) Then
                 Call frmLocation.GetPositionFromName(txt(i + 3), txt(i + 4), txt(i + 5), blnError, udtLocation, False)
                 Call frmLocation.EvaluateLoc(udtLocation)
-                If Abs(udtLocation.dblLatitude) < 29 Or Abs(udtLocation.dblLatitude > 35) Then
+                If Abs(udtLocation.dblLatitude) < 29 Or Abs(udtLocation.dblLatitude) > 35 Then
                     blnSelect = False
                 End If
             End If

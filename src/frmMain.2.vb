@@ -27,7 +27,7 @@ Partial Friend Class frmMain
 		If Not blnValid Then Exit Sub
 		' Types below ConventionalTime are day numbers with no time of day. dblTime is cleared so
 		' that dblDate + dblTime is the date alone.
-		If udtDate.enmDateType >= Main.DateType.ConventionalTime Then
+		If udtDate.enmDateType >= Main.DateType.gregorian Then
 			frmTime.EvaluateTime(blnValid)
 			If Not blnValid Then Exit Sub
 			lblTime.Text = strTexts(64 + intLanguage) & " " & (frmTime.WriteTime(udtTime, 0, blnValid, True))
@@ -49,7 +49,7 @@ Partial Friend Class frmMain
 			If Not blnValid Then Exit Sub
 			Me.lblOutput3.Text = frmDate.WriteDate(udtNewDate, blnValid, False, False, True, False)
 			If Not blnValid Then Exit Sub
-			If udtNewDate.enmDateType >= Main.DateType.ConventionalTime Then
+			If udtNewDate.enmDateType >= Main.DateType.gregorian Then
 				Me.lblOutput3.Text = Me.lblOutput3.Text & " " & (frmTime.WriteTime(udtNewTime, 0, blnValid, True))
 			End If
 		Else
@@ -98,23 +98,23 @@ Partial Friend Class frmMain
 				'no leap seconds
 				ZeroTime = udtUTC.ZeroTime(dblFixed)
 				
-			Case Main.TimeType.CT
+			Case Main.TimeType.localt
 				'no leap seconds
 				ZeroTime = udtLocal.ZeroTime(dblFixed, blnValid)
-			Case Main.TimeType.AST
+			Case Main.TimeType.meansolar
 				ZeroTime = udtMeanSolar.ZeroTime(dblFixed)
 				
-			Case Main.TimeType.ATST
+			Case Main.TimeType.truesolar
 				ZeroTime = udtTrueSolar.ZeroTime(dblFixed, blnValid)
 				
-			Case Main.TimeType.AST0
+			Case Main.TimeType.gmst
 				'no leap seconds
 				Call udtUTC.ZeroTime(dblFixed)
 				
-			Case Main.TimeType.AST1
+			Case Main.TimeType.lst
 				udtMeanSolar.ZeroTime(dblFixed)
 				
-			Case Main.TimeType.ATST0
+			Case Main.TimeType.seasonal
 				ZeroTime = udtTrueSolar.ZeroTime(dblFixed, blnValid)
 				
 		End Select
@@ -151,9 +151,9 @@ ErrHandler:
 		End If
 		udtDateIn.enmDateType = enmDateType
 		' Day-number types only convert the number and never set the eve flag.
-		If enmDateType < Main.DateType.ConventionalTime Then
+		If enmDateType < Main.DateType.gregorian Then
 			Select Case enmDateType
-				Case Main.DateType.SDN
+				Case Main.DateType.Fixed
 					udtDateIn.dblDayNumber = dblFixed
 				Case Main.DateType.JD
 					udtDateIn.dblDayNumber = udtJD.fixed_jd(dblFixed, blnValid)
@@ -205,13 +205,13 @@ ErrHandler:
 				frmDate.Close()
 				Call StartEndOfDay(Int(dblFixed - intShift), enmDateType, enmTimeType, dblZeroTime, dblZeroDate, blnValid, intDayShift)
 			Loop 
-			If dblStart > 0 And enmDateType < Main.DateType.TrueSolarDayEve Then
+			If dblStart > 0 And enmDateType < Main.DateType.Hebrew Then
 				intDayShift = intDayShift + 1
 			End If
 			Call StartEndOfDay(Int(dblFixed - intShift + intDayShift - dblStart), enmDateType, enmTimeType, dblZeroTime, dblZeroDate, blnValid, intDayShift)
 			' longitude / 360 turns degrees into a fraction of a day, so 90 degrees adds 0.25.
 			' Only date types at or above TrueSolarDayEve can be flagged as an eve.
-			If dblFixed < Int(dblZeroTime + (udtLocation.dblLongitude / 360)) + 1 And udtDateIn.enmDateType >= Main.DateType.TrueSolarDayEve Then
+			If dblFixed < Int(dblZeroTime + (udtLocation.dblLongitude / 360)) + 1 And udtDateIn.enmDateType >= Main.DateType.Hebrew Then
 				udtDateIn.blneve = True
 			Else
 				udtDateIn.blneve = False
@@ -259,17 +259,17 @@ ErrHandler:
 					' The UTC class takes blnValid before intDayShift, which is the reverse of the
 					' other classes, so keep this argument order when editing.
 					Call udtUTC.StartEndOfDay(dblFix, enmDateType, dblStart, dblEnd, blnValid, intDayShift)
-				Case Main.TimeType.CT
+				Case Main.TimeType.localt
 					Call udtLocal.StartEndOfDay(dblFix, enmDateType, dblStart, dblEnd, intDayShift, blnValid)
 				' AST and AST1 share mean solar bounds, ATST and ATST0 share true solar bounds,
 				' and AST0 uses UTC bounds.
-				Case Main.TimeType.AST, _
-					Main.TimeType.AST1
+				Case Main.TimeType.meansolar, _
+					Main.TimeType.lst
 					Call udtMeanSolar.StartEndOfDay(dblFix, enmDateType, dblStart, dblEnd, intDayShift, blnValid)
-				Case Main.TimeType.ATST, _
-					Main.TimeType.ATST0
+				Case Main.TimeType.truesolar, _
+					Main.TimeType.seasonal
 					Call udtTrueSolar.StartEndOfDay(dblFix, enmDateType, dblStart, dblEnd, intDayShift, blnValid)
-				Case Main.TimeType.AST0
+				Case Main.TimeType.gmst
 					Call udtUTC.StartEndOfDay(dblFix, enmDateType, dblStart, dblEnd, blnValid, intDayShift)
 			End Select
 		Else

@@ -180,7 +180,7 @@ Partial Friend Class frmMain
 			Case Main.TimeType.truesolar
 				' Date types ordered before eclipse never mark a second true solar time, and
 				' neither does a gap under 0.999 day.
-				If enmDateType < Main.DateType.eclipse Or dblFix - dblStart < 0.999 Then
+				If enmDateType < Main.DateType.Hebrew Or dblFix - dblStart < 0.999 Then
 					udtTimeOut.blnSecondTime = False
 				ElseIf dblFix - dblStart > 1.001 Then 
 					udtTimeOut.blnSecondTime = True
@@ -201,7 +201,7 @@ Partial Friend Class frmMain
 		
 		' This flag depends on the declared order of the TimeType and DateType members; reordering
 		' either enum changes the result.
-		udtTimeStart.blnSecondTime = (udtTimeStart.enmTimeType > Main.TimeType.localt Or enmDateType > Main.DateType.truesolar) And (udtTimeStart.enmTimeType < Main.TimeType.seasonal Or enmDateType < Main.DateType.eclipse)
+		udtTimeStart.blnSecondTime = (udtTimeStart.enmTimeType > Main.TimeType.localt Or enmDateType > Main.DateType.gregorian) And (udtTimeStart.enmTimeType < Main.TimeType.seasonal Or enmDateType < Main.DateType.Hebrew)
 		
 		'The date is initially set so that a date change will not take place.
 		dblJDECache = Main.dblDate
@@ -284,7 +284,7 @@ FixedToTimeError:
 		cboOption2.Text = VB6.GetItemString(Me.cboOption2, Main.enmLastTimeType)
 		' Date types ordered before truesolar have no time type choice, so the second combo is
 		' hidden.
-		If cboOption.SelectedIndex < Main.DateType.truesolar Then
+		If cboOption.SelectedIndex < Main.DateType.gregorian Then
 			lblOption2.Visible = False
 			cboOption2.Visible = False
 		Else

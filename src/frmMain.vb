@@ -74,4 +74,119 @@ Partial Friend Class frmMain
 
 	Private isChangingLanguage As Boolean
 
+	Private udtDesignBounds As New Dictionary(Of Control, Rectangle)
+
+	''' <summary>
+	''' Sets every caption of the main window from strTexts in intLanguage and fills cboLanguage
+	''' with the language names (strTexts 0-7), keeping the chosen body or date type and option.
+	''' </summary>
+	Friend Sub setLanguage()
+		isChangingLanguage = True
+		cboLanguage.Items.Clear()
+		cboLanguage.Items.Add(strTexts(intLanguage * 4))
+		cboLanguage.Items.Add(strTexts(intLanguage * 4 + 2))
+		cboLanguage.SelectedIndex = intLanguage
+		isChangingLanguage = False
+		cmdOptions.Text = strTexts(22 + intLanguage)
+		cmdSave.Text = strTexts(24 + intLanguage)
+		cmdPrint.Text = strTexts(26 + intLanguage)
+		cmdHelp.Text = strTexts(28 + intLanguage)
+		cmdCRight.Text = strTexts(30 + intLanguage)
+		cmdExit.Text = strTexts(32 + intLanguage)
+		fraInput.Text = strTexts(34 + intLanguage)
+		fraOutput.Text = strTexts(36 + intLanguage)
+		optBody.Text = strTexts(38 + intLanguage)
+		optConvert.Text = strTexts(40 + intLanguage)
+		lblLanguage.Text = strTexts(42 + intLanguage)
+		cmdChangeDate.Text = strTexts(44 + intLanguage)
+		cmdChangeTime.Text = strTexts(44 + intLanguage)
+		cmdChangeLocation.Text = strTexts(44 + intLanguage)
+		cmdChangeWeather.Text = strTexts(44 + intLanguage)
+		cmdObserver.Text = strTexts(44 + intLanguage)
+		cmdCriterion.Text = strTexts(44 + intLanguage)
+		Me.Text = strTexts(46 + intLanguage)
+		lblCriterion.Text = strTexts(70 + intLanguage) & ": " & strTexts(866 + udtCriterion.intType * 2 + intLanguage)
+		If cboOption.Items.Count > 0 Then
+			intLastPar = cboOption2.SelectedIndex
+			If optBody.Checked Then
+				intLastPlanet = cboOption.SelectedIndex
+				BodyNameCombo()
+				BodyCombo()
+			Else
+				enmLastDateType = cboOption.SelectedIndex
+				DateCombo()
+				TimeCombo()
+			End If
+		End If
+	End Sub
+
+	''' <summary>
+	''' Scales every control from its designer bounds to the client size, as the dialogs' MyRedraw
+	''' do, mirrored in right-to-left mode.
+	''' </summary>
+	Private Sub MyRedraw()
+		Dim size As Double
+		Dim location As System.Drawing.Point
+		Dim objsize As System.Drawing.Size
+
+		If Not Me.Visible Then Exit Sub
+		size = Math.Min(Me.ClientSize.Width / 603, Me.ClientSize.Height / 365)
+		If size < 0.1 Then Exit Sub
+		If udtDesignBounds.Count = 0 Then
+			For Each ctl As Control In Me.Controls
+				udtDesignBounds.Add(ctl, ctl.Bounds)
+			Next
+			For Each ctl As Control In fraInput.Controls
+				udtDesignBounds.Add(ctl, ctl.Bounds)
+			Next
+			For Each ctl As Control In fraOutput.Controls
+				udtDesignBounds.Add(ctl, ctl.Bounds)
+			Next
+		End If
+		Me.RightToLeft = If(blnRtl, RightToLeft.Yes, RightToLeft.No)
+		Me.Font = New System.Drawing.Font("Arial", CSng(8 * size))
+		For Each design As KeyValuePair(Of Control, Rectangle) In udtDesignBounds
+			Main.setsize(design.Value.X, design.Value.Y, design.Value.Width, design.Value.Height, size, design.Key.Parent.ClientSize.Width, location, objsize)
+			design.Key.Location = location
+			design.Key.Size = objsize
+			design.Key.Font = Me.Font
+		Next
+	End Sub
+
+	''' <summary>
+	''' The body's internal name (Sun, Moon, ..., a star's English name) from its name in the list.
+	''' </summary>
+	Friend Function TranslateHBody(ByVal strName As String) As String
+		Dim strBodies() As String = {"Sun", "Moon", "Mercury", "Venus", "Mars", "Jupiter", "Saturn"}
+		Dim i As Short
+		For i = 0 To 6
+			If strName = strTexts(852 + 2 * i + intLanguage) Then Return strBodies(i)
+		Next
+		For i = 0 To intNStars - 1
+			If strName = udtStar(i).strName(intLanguage) Then Return udtStar(i).strName(0)
+		Next
+		Return strName
+	End Function
+
+	''' <summary>
+	''' The body's name in the current language from its internal name.
+	''' </summary>
+	Friend Function UnTranslateHBody(ByVal strHBody As String) As String
+		Dim strBodies() As String = {"Sun", "Moon", "Mercury", "Venus", "Mars", "Jupiter", "Saturn"}
+		Dim i As Short = Array.IndexOf(strBodies, strHBody)
+		If i >= 0 Then Return strTexts(852 + 2 * i + intLanguage)
+		For i = 0 To intNStars - 1
+			If strHBody = udtStar(i).strName(0) Then Return udtStar(i).strName(intLanguage)
+		Next
+		Return strHBody
+	End Function
+
+	Private Sub frmMain_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+		MyRedraw()
+	End Sub
+
+	Private Sub cmdExit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdExit.Click
+		Me.Close()
+	End Sub
+
 End Class

@@ -43,7 +43,7 @@ Partial Class frmTime
 	'Do not modify it using the code editor.
 	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
-        Dim resources As System.Resources.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmTime))
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmTime))
         Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
         Me.txtSeconds = New System.Windows.Forms.TextBox
         Me.cmdCancel = New System.Windows.Forms.Button

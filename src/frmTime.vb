@@ -142,7 +142,7 @@ Friend Class frmTime
                 '------------------------------------------------------------------------------------
                 'Local time
                 '------------------------------------------------------------------------------------
-            Case TimeType.local
+            Case TimeType.localt
                 dblTime = EvaluateLocal.FromLocal(udtTime, blnValid, udtDate.enmDateType)
                 '------------------------------------------------------------------------------------
                 'Mean solar time
@@ -222,7 +222,7 @@ EvaluateError:
 	''' </summary>
 	Private Sub cboTimeType_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cboTimeType.SelectedIndexChanged
 		'Update visibility of controls
-		opt24Hr.Enabled = CBool(CInt(cboTimeType.SelectedIndex = CShort(TimeType.utc)) Or CInt(cboTimeType.SelectedIndex = CShort(TimeType.local)) Or CInt(cboTimeType.SelectedIndex = CShort(TimeType.meanSolar)) Or CInt(cboTimeType.SelectedIndex = CShort(TimeType.trueSolar)))
+		opt24Hr.Enabled = CBool(CInt(cboTimeType.SelectedIndex = CShort(TimeType.utc)) Or CInt(cboTimeType.SelectedIndex = CShort(TimeType.localt)) Or CInt(cboTimeType.SelectedIndex = CShort(TimeType.meanSolar)) Or CInt(cboTimeType.SelectedIndex = CShort(TimeType.trueSolar)))
 		optAmPm.Enabled = opt24Hr.Enabled
 		optAM.Enabled = opt24Hr.Enabled Or (cboTimeType.SelectedIndex = CShort(TimeType.seasonal))
 		optPM.Enabled = optAM.Enabled
@@ -531,7 +531,7 @@ EvaluateError:
             Select Case udtTimeIn.enmTimeType
                 Case TimeType.utc
                     WriteTime = WriteTime & " " & strTexts(838 + intLanguage)
-                Case TimeType.local
+                Case TimeType.localt
                     WriteTime = WriteTime & " " & strTexts(840 + intLanguage)
                 Case TimeType.meanSolar
                     WriteTime = WriteTime & " " & strTexts(842 + intLanguage)

@@ -30,17 +30,17 @@ Friend Class frmWeather
 
         Select Case udtWeather.udtBasis
 
-            Case WeatherBasis.Climate
+            Case WeatherBasis.fixedw
                 udtWeatherNow.dblHumidity = udtWeather.udtClimate.udtHumidity.dblMean
                 udtWeatherNow.dblPressure = udtWeather.udtClimate.udtPressure.dblMean
                 udtWeatherNow.dblTemperature = udtWeather.udtClimate.udtTemperature.dblMean
 
-            Case WeatherBasis.Mean
+            Case WeatherBasis.manual
                 udtWeatherNow.dblHumidity = udtWeather.udtClimate.udtHumidity.dblMean
                 udtWeatherNow.dblPressure = udtWeather.udtClimate.udtPressure.dblMean
                 udtWeatherNow.dblTemperature = udtWeather.udtClimate.udtTemperature.dblMean
 
-            Case WeatherBasis.Global
+            Case WeatherBasis.GlobalW
                 udtWeatherNow.dblHumidity = 50
                 udtWeatherNow.dblPressure = 1010 + 10 * sinD(2 * udtPosition.dblLatitude)
                 ' Only south of -45 degrees: at -90 this subtracts 15 mbar.
@@ -49,7 +49,7 @@ Friend Class frmWeather
                 ' Example: latitude 60 at sea level gives 27 - 28.02 = -1.02.
                 udtWeatherNow.dblTemperature = 27 - System.Math.Abs(udtPosition.dblLatitude) * 0.467 + dblHeightTempAdj(udtPosition.dblHeight, 0)
 
-            Case WeatherBasis.Local
+            Case WeatherBasis.LocalW
                 ' search for closest location where climate data is given
                 dblMinDistance = 1000000.0#
 
@@ -144,17 +144,17 @@ Friend Class frmWeather
         Select Case udtWeather.udtBasis
 
             ' Climate returns the plain means here, while Mean adds the annual and daily terms.
-            Case WeatherBasis.Climate
+            Case WeatherBasis.fixedw
                 udtWeatherNow.dblHumidity = udtWeather.udtClimate.udtHumidity.dblMean
                 udtWeatherNow.dblPressure = udtWeather.udtClimate.udtPressure.dblMean
                 udtWeatherNow.dblTemperature = udtWeather.udtClimate.udtTemperature.dblMean
 
-            Case WeatherBasis.Mean
+            Case WeatherBasis.manual
                 udtWeatherNow.dblHumidity = udtWeather.udtClimate.udtHumidity.dblMean + dblSun * udtWeather.udtClimate.udtHumidity.dblAnnualRange + dblDayFraction * udtWeather.udtClimate.udtHumidity.dblDailyRange
                 udtWeatherNow.dblPressure = udtWeather.udtClimate.udtPressure.dblMean + dblSun * udtWeather.udtClimate.udtPressure.dblAnnualRange + dblDayFraction * udtWeather.udtClimate.udtPressure.dblDailyRange
                 udtWeatherNow.dblTemperature = udtWeather.udtClimate.udtTemperature.dblMean + dblSun * udtWeather.udtClimate.udtTemperature.dblAnnualRange + dblDayFraction * udtWeather.udtClimate.udtTemperature.dblDailyRange
 
-            Case WeatherBasis.Global
+            Case WeatherBasis.GlobalW
                 ' mean ground level pressure in standard agreement with geoid
                 ' not for any weather
                 ' not for deep troughs in atmospheric pressure
@@ -169,7 +169,7 @@ Friend Class frmWeather
                 ' mean ground level temperature adjusted for height, with summer and winter and daily variation added
                 udtWeatherNow.dblTemperature = 27 - Math.Abs(udtPosition.dblLatitude) * 0.467 + dblHeightTempAdj(udtPosition.dblHeight, 0) + 50 * sinD(udtLocation.dblLatitude) * dblSun + 2 * dblDayFraction
 
-            Case WeatherBasis.Local
+            Case WeatherBasis.LocalW
                 ' search for closest weather data
                 dblMinDistance = 1000000.0#
 
@@ -308,13 +308,13 @@ ErrorHandler:
         WriteWeather = strTexts(526 + intLanguage) & " "
 
         Select Case udtWeather.udtBasis
-            Case WeatherBasis.Global
+            Case WeatherBasis.GlobalW
                 WriteWeather = WriteWeather & strTexts(926 + intLanguage) & " "
-            Case WeatherBasis.Local
+            Case WeatherBasis.LocalW
                 WriteWeather = WriteWeather & strTexts(928 + intLanguage) & " "
-            Case WeatherBasis.Mean
+            Case WeatherBasis.manual
                 WriteWeather = WriteWeather & strTexts(930 + intLanguage) & " "
-            Case WeatherBasis.Climate
+            Case WeatherBasis.fixedw
                 WriteWeather = WriteWeather & strTexts(932 + intLanguage) & " "
             Case Else
                 Err.Raise(vbObjectError + 1, "frmWeather.WriteWeather", "Invalid udtWeather.udtBasis: " & udtWeather.udtBasis)
@@ -647,13 +647,13 @@ ErrorHandler:
         cboBasis.SelectedIndex = CInt(udtWeather.udtBasis)
         ' could also be specified as:
         Select Case (udtWeather.udtBasis)
-            Case WeatherBasis.Global
+            Case WeatherBasis.GlobalW
                 cboBasis.Text = strTexts(926 + intLanguage)
-            Case WeatherBasis.Local
+            Case WeatherBasis.LocalW
                 cboBasis.Text = strTexts(928 + intLanguage)
-            Case WeatherBasis.Mean
+            Case WeatherBasis.manual
                 cboBasis.Text = strTexts(930 + intLanguage)
-            Case WeatherBasis.Climate
+            Case WeatherBasis.fixedw
                 cboBasis.Text = strTexts(932 + intLanguage)
         End Select
 
@@ -911,7 +911,7 @@ ErrorHandler:
             If MyMsgBox.DialogResult = Windows.Forms.DialogResult.OK Then
                 ' Setting the index raises cboBasis_SelectedIndexChanged, which re-enables the
                 ' boxes for the local basis before the values are written.
-                cboBasis.SelectedIndex = CInt(WeatherBasis.Local)
+                cboBasis.SelectedIndex = CInt(WeatherBasis.LocalW)
                 txtTM.Text = "16"
                 txtPM.Text = "923.4"
                 txtHM.Text = "68.5"
