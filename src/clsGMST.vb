@@ -34,6 +34,9 @@ Friend Class clsGMST
         ' this gives Julian centuries since J2000.
         dblCentury = Int(dblDate + 1721424.5 - 2451545) / 36525
 
+        ' GMST at 0h UT, as a fraction of a day
+        dblTemp = (6.697374558 + dblCentury * (2400.0513385167 + _
+                dblCentury * (0.000025862 - dblCentury * 0.00000000172))) / 24
         dblTemp -= Int(dblTemp)
 
         ' Convert input from sexagesimal to decimal
@@ -110,7 +113,7 @@ Err_Handler:
         ' Keep fractional part of a day
         dblTemp2 -= Int(dblTemp2)
 
-        udtTime.blnSecondTime = ((dblFix - dblEndDay) / dblSidSolDaysPerMeanSolarDay >= 1)
+        udtTimeIn.blnSecondTime = ((dblFix - dblEndDay) / dblSidSolDaysPerMeanSolarDay >= 1)
 
         ' Strip off any integer along the way
         dblSolarTime = (dblFix - Int(dblFix)) / dblSidSolDaysPerMeanSolarDay + dblTemp2

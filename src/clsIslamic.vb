@@ -59,7 +59,7 @@ ErrorHandler:
         Dim intDoy As Short
 
         udtDateOut.enmDateType = Main.DateType.Islamic
-        If intDateForMonthName = lngDate And dblDate <> 0 Then
+        If intDateForMonthName = lngDate And lngDate <> 0 Then
             udtDateOut.intDateOfMonth = udtDateForMonthName.intDateOfMonth
             udtDateOut.intMonth = udtDateForMonthName.intMonth
             udtDateOut.intYear = udtDateForMonthName.intYear

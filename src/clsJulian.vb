@@ -91,7 +91,7 @@ ErrorHandler:
         End If
 
         udtDateOut.enmDateType = Main.DateType.julian
-        If intDateForFixed_Julian = lngDate And dblDate <> 0 Then
+        If intDateForFixed_Julian = lngDate And lngDate <> 0 Then
             udtDateOut.intDateOfMonth = udtDateForFixed_Julian.intDateOfMonth
             udtDateOut.intMonth = udtDateForFixed_Julian.intMonth
             udtDateOut.intYear = udtDateForFixed_Julian.intYear

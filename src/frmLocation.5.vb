@@ -11,7 +11,7 @@ Partial Friend Class frmLocation
 		Dim intTown As Short
 		Dim intCountry As Short
 		Dim intNeighborhood As Short
-		Dim udtTZ() As Object
+		Dim udtTZ() As TimeZone
 		Dim clsDMS As New clsDMS
 		
 		blnAllowChange = False

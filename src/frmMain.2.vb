@@ -109,10 +109,10 @@ Partial Friend Class frmMain
 				
 			Case Main.TimeType.gmst
 				'no leap seconds
-				Call udtUTC.ZeroTime(dblFixed)
+				ZeroTime = udtUTC.ZeroTime(dblFixed)
 				
 			Case Main.TimeType.lst
-				udtMeanSolar.ZeroTime(dblFixed)
+				ZeroTime = udtMeanSolar.ZeroTime(dblFixed)
 				
 			Case Main.TimeType.seasonal
 				ZeroTime = udtTrueSolar.ZeroTime(dblFixed, blnValid)

@@ -139,9 +139,9 @@ ErrorHandler:
             MsgBox(err_descr)
         Else
             If (optOverall.Checked <> Main.udtObserver.blnOverall) Or (txtLevel.Text <> CStr(Main.udtObserver.dblLevel)) Then
-                Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
-            Else
                 Me.DialogResult = System.Windows.Forms.DialogResult.OK
+            Else
+                Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
             End If
             EvaluateObserver()
             blnCancelled = True

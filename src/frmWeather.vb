@@ -269,7 +269,7 @@ Friend Class frmWeather
             Err.Raise(vbObjectError + 1, "frmWeather.GetWeatherNow", "Invalid humidity: " & udtWeatherNow.dblHumidity)
         End If
 
-        If udtWeatherNow.dblPressure < 0 Or udtWeatherNow.dblHumidity > 1200 Then
+        If udtWeatherNow.dblPressure < 0 Or udtWeatherNow.dblPressure > 1200 Then
             Err.Raise(vbObjectError + 1, "frmWeather.GetWeatherNow", "Invalid pressure: " & udtWeatherNow.dblPressure)
         End If
 
