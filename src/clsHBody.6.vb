@@ -307,6 +307,7 @@ L_ErrorHandler:
 
                     ' Release the parsed strings; only dblMoonMag is kept.
                     ReDim strMoonMag(-1)
+                    blnMoonMagRead = True
                 End If
 
                 ' Interpolate the magnitude in the table

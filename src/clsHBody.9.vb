@@ -99,8 +99,6 @@ Partial Friend Class clsHBody
                 blnNeverRises = .blnNeverRises
                 blnNeverSets = .blnNeverSets
             Else
-                .blnUpdated = True
-
                 blnChangedInput = False
 
                 Me.Meridian(strHBody, lngFix, 0, dblMerSetPrev, blnValid, 0)        'Determine previous meridional transit time
@@ -472,6 +470,7 @@ Partial Friend Class clsHBody
                 .blnPhotometric = blnPhotometric
                 .blnNeverRises = blnNeverRises
                 .blnNeverSets = blnNeverSets
+                .blnUpdated = True
             End If
         End With
         Exit Sub

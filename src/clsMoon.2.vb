@@ -831,6 +831,8 @@ Partial Friend Class clsMoon
             Case 2
                 Dim dblFix0 As Double, dblLast As Double
                 Dim shrDay As Short
+                lngDate = frmDate.ToLngDate(dblFix, blnValid)
+                If Not blnValid Then Exit Function
                 udtHHz.RiseSet("Moon", lngDate, False, dblFix0, True, blnVisible, blnNewMoon, blnValid, -1, False, 0)
                 If Not blnValid Then Exit Function
 

@@ -58,7 +58,7 @@ Partial Friend Class frmMain
 			End Select
 		Case 9
 			Main.lngGraphType = 4
-			lblOutput3.Text = clsMoon.FirstVisible("Moon", Main.dblDate + Main.dblTime, False, True, False)
+			lblOutput3.Text = clsMoon.FirstVisible("Moon", Main.dblDate + Main.dblTime, False, True, False, 2)
 		Case 10
 			lblOutput3.Text = clsMoon.CriterionText
 		Case 11

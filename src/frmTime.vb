@@ -503,9 +503,9 @@ EvaluateError:
         If Not (udtTimeIn.bln24Hr) Then
             If udtTimeIn.enmTimeType = TimeType.seasonal Then
                 If udtTimeIn.blnPM Then
-                    WriteTime = WriteTime & " " & strTexts(528 + intLanguage)
+                    WriteTime = WriteTime & " " & strTexts(498 + intLanguage)
                 Else
-                    WriteTime = WriteTime & " " & strTexts(524 + intLanguage)
+                    WriteTime = WriteTime & " " & strTexts(496 + intLanguage)
                 End If
             Else
                 If udtTimeIn.blnPM Then
