@@ -456,7 +456,7 @@ errorHandler:
                 MonthName_Renamed = strTexts(110 + (29 + intMonth) * 2 + intLanguage)
             Else
                 If HebrewLeapYear(intYear) Then
-                    MonthName_Renamed = strTexts(194 + intLanguage)
+                    MonthName_Renamed = strTexts(198 + intLanguage)
                 Else
                     MonthName_Renamed = strTexts(196 + intLanguage)
                 End If

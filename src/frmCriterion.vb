@@ -36,14 +36,14 @@ Friend Class frmCriterion
             ' 2 or 3.
             If Not (Me.cboMoonBright.SelectedIndex >= 3 And Me.cboMoonBright.SelectedIndex <= 4) And Me.cboFrom.SelectedIndex > 1 Then
                 Evaluate = True
-                strError = Main.strTexts(882 + Main.intLanguage)
+                strError = Main.strTexts(100 + Main.intLanguage)
             End If
             If Not IsNumeric(Me.txtWhen.Text) Then
                 If Not Evaluate Then
                     strError = strError & vbNewLine
                     Evaluate = True
                 End If
-                strError = strError & Main.strTexts(884 + Main.intLanguage)
+                strError = strError & Main.strTexts(102 + Main.intLanguage)
             Else
                 ' Range limits are inclusive and depend on the unit chosen in cboWhen: index 0
                 ' allows 0 to 10, index 1 allows 0 to 60, index 2 allows 0 to 1. Index 3 has no
@@ -55,7 +55,7 @@ Friend Class frmCriterion
                                 strError = strError & vbNewLine
                                 Evaluate = True
                             End If
-                            strError = strError & Main.strTexts(886 + Main.intLanguage)
+                            strError = strError & Main.strTexts(104 + Main.intLanguage)
                         End If
                     Case 1
                         If CDbl(Me.txtWhen.Text) < 0 Or CDbl(Me.txtWhen.Text) > 60 Then
@@ -63,7 +63,7 @@ Friend Class frmCriterion
                                 strError = strError & vbNewLine
                                 Evaluate = True
                             End If
-                            strError = strError & Main.strTexts(888 + Main.intLanguage)
+                            strError = strError & Main.strTexts(106 + Main.intLanguage)
                         End If
                     Case 2
                         If CDbl(Me.txtWhen.Text) < 0 Or CDbl(Me.txtWhen.Text) > 1 Then
@@ -71,7 +71,7 @@ Friend Class frmCriterion
                                 strError = strError & vbNewLine
                                 Evaluate = True
                             End If
-                            strError = strError & Main.strTexts(890 + Main.intLanguage)
+                            strError = strError & Main.strTexts(108 + Main.intLanguage)
                         End If
                 End Select
             End If
