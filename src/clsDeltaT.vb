@@ -144,9 +144,9 @@ Friend Class clsDeltaT
                     dblTemp(0) = dblDeltaT(0)
                     dblTemp(1) = dblDeltaT(1)
                     dblDate = Interp(dblTemp, (dblYear - 1620) / 2, 2, True)
-                ElseIf dblYear > 2009 Then
-                    dblTemp(0) = dblDeltaT(190)
-                    dblTemp(1) = dblDeltaT(191)
+                ElseIf dblYear >= 2009 Then
+                    dblTemp(0) = dblDeltaT(194)
+                    dblTemp(1) = dblDeltaT(195)
                     dblDate = Interp(dblTemp, (dblYear - 1616 - 392) / 2, 2, True)
                 Else
                     ' Same scheme with 2-year spacing: year 1900 uses entries 139 to 141 (1898,
