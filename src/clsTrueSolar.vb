@@ -237,11 +237,10 @@ ErrorHandler:
 
         Dim intDayShift As Short
 
-        Call hb.Meridian("Sun", CInt(Int(dblFix)), 180, ZeroTime, blnValid, -180)
+        Call hb.Meridian("Sun", CInt(Int(dblFix)), -180, ZeroTime, blnValid, -180)
 
-        ' Subtracting the local day number leaves a day fraction. Longitude 90 shifts dblFix
-        ' by 0.25 day before Int is taken.
-        ZeroTime = ZeroTime - Int(dblFix + udtLocation.dblLongitude / 360)
+        ' Subtracting the day number that Meridian was given leaves the day fraction.
+        ZeroTime = ZeroTime - Int(dblFix)
 
         Exit Function
 ErrorHandler:

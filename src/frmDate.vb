@@ -368,9 +368,9 @@ ErrHandler:
                 If udtDateIn.blneve Then
                     Select Case intLanguage
                         Case 0
-                            WriteDate = WriteDate & strTexts(152 + intLanguage)
+                            WriteDate = WriteDate & strTexts(154 + intLanguage)
                         Case 1
-                            WriteDate = strTexts(152 + intLanguage) & WriteDate
+                            WriteDate = strTexts(154 + intLanguage) & WriteDate
                     End Select
                 End If
                 Select Case intLanguage

@@ -195,13 +195,13 @@ ErrHandler:
 			' the one whose bounds enclose dblFixed.
 			Do While dblFixed > dblZeroDate
 				intShift = intShift - 1
-				Call frmDate.ToDate(Int(dblFixed + intShift + intDayShift), enmDateType, udtDateIn, blnValid)
+				Call frmDate.ToDate(Int(dblFixed - intShift + intDayShift), enmDateType, udtDateIn, blnValid)
 				frmDate.Close()
 				Call StartEndOfDay(Int(dblFixed - intShift), enmDateType, enmTimeType, dblZeroTime, dblZeroDate, blnValid, intDayShift)
 			Loop 
 			Do While dblFixed < dblZeroTime
 				intShift = intShift + 1
-				Call frmDate.ToDate(Int(dblFixed + intShift + intDayShift), enmDateType, udtDateIn, blnValid)
+				Call frmDate.ToDate(Int(dblFixed - intShift + intDayShift), enmDateType, udtDateIn, blnValid)
 				frmDate.Close()
 				Call StartEndOfDay(Int(dblFixed - intShift), enmDateType, enmTimeType, dblZeroTime, dblZeroDate, blnValid, intDayShift)
 			Loop 

@@ -205,8 +205,8 @@ EvaluateError:
 		txtMinutes.Text = CStr(udtTime.udtDms.intMinutes)
 		txtSeconds.Text = CStr(udtTime.udtDms.dblSeconds)
 		If cboTimeType.SelectedIndex = CShort(TimeType.seasonal) Then
-			optAM.Text = strTexts(496 + intLanguage) '"daytime"
-			optPM.Text = strTexts(498 + intLanguage) '"nighttime
+			optAM.Text = strTexts(496 + intLanguage) '"nighttime"
+			optPM.Text = strTexts(498 + intLanguage) '"daytime"
 		Else
 			'Revert to normal AM/PM label
 			optAM.Text = strTexts(492 + intLanguage) '"a.m."
@@ -227,8 +227,8 @@ EvaluateError:
 		optAM.Enabled = opt24Hr.Enabled Or (cboTimeType.SelectedIndex = CShort(TimeType.seasonal))
 		optPM.Enabled = optAM.Enabled
 		If cboTimeType.SelectedIndex = CShort(TimeType.seasonal) Then
-			optAM.Text = strTexts(496 + intLanguage) '"daytime"
-			optPM.Text = strTexts(498 + intLanguage) '"nighttime
+			optAM.Text = strTexts(496 + intLanguage) '"nighttime"
+			optPM.Text = strTexts(498 + intLanguage) '"daytime"
 		Else
 			'Revert to normal AM/PM label
 			optAM.Text = strTexts(492 + intLanguage) '"a.m."
@@ -1218,8 +1218,8 @@ FromAMPMError:
 				' Repeats the relabelling done by SelectedIndexChanged; that event does not fire
 				' when the index was already the default one.
 				If cboTimeType.SelectedIndex = CShort(TimeType.seasonal) Then
-					optAM.Text = strTexts(496 + intLanguage) '"daytime"
-					optPM.Text = strTexts(498 + intLanguage) '"nighttime
+					optAM.Text = strTexts(496 + intLanguage) '"nighttime"
+					optPM.Text = strTexts(498 + intLanguage) '"daytime"
 				Else
 					'Revert to normal AM/PM label
 					optAM.Text = strTexts(492 + intLanguage) '"a.m."
