@@ -32,7 +32,7 @@ Friend Class clsGMST
 
         ' 1721424.5 turns a fixed date into a Julian day. 2451545 is the Julian day of J2000, so
         ' this gives Julian centuries since J2000.
-        dblCentury = Int(dblDate + 1721424.5 - 2451545) / 36525
+        dblCentury = (Int(dblDate) + 1721424.5 - 2451545) / 36525
 
         ' GMST at 0h UT, as a fraction of a day
         dblTemp = (6.697374558 + dblCentury * (2400.0513385167 + _

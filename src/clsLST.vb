@@ -17,11 +17,11 @@ Friend Class clsLST
         blnValid = True
 
         'Local find the GMST at zero LST using the GMST
-        dblT = Int(dblDate + 1721424.5 - 2451545) / 36525
+        dblT = (Int(dblDate) + 1721424.5 - 2451545) / 36525
         ' Adding 1721424.5 makes a Julian Date, so subtracting 2451545 (J2000.0) and dividing by
         ' 36525 gives Julian centuries. The polynomial gives GMST at 0h UT in hours. The longitude
         ' share is scaled by 0.99726956633, the ratio of the sidereal day to the solar day.
-        dblGMST = (6.697374558 + (2400.0513385167 + (0.000025862 - 0.00000000172 * dblT) * dblT) * dblT) / 24 + (udtLocation.dblLongitude / 360) * 0.99726956633
+        dblGMST = (6.697374558 + (2400.0513385167 + (0.000025862 - 0.00000000172 * dblT) * dblT) * dblT) / 24 + udtLocation.dblLongitude / 360
 
         'Subtract the truncated dblGMST to keep the value small.
         dblGMST -= Int(dblGMST)
@@ -76,7 +76,6 @@ ErrorTrap:
         Dim dblT, dblGMST As Double
 
         'This procedure is only called with udttimein of type mt or lt
-        'For lt, dblTime will have 1 added if required before calling this routine
 
         On Error GoTo ErrorTrap
         blnValid = True
@@ -91,15 +90,15 @@ ErrorTrap:
         udtTimeIn.enmTimeType = TimeType.lst
 
         'Local find the GMST at zero LST using the GMST
-        dblT = Int(dblFix + 1721424.5 - 2451545) / 36525
+        dblT = (Int(dblFix) + 1721424.5 - 2451545) / 36525
         dblGMST = (6.697374558 + (2400.0513385167 +
-            (0.000025862 - 0.00000000172 * dblT) * dblT) * dblT) / 24 + (udtLocation.dblLongitude / 360) * 0.99726956633
+            (0.000025862 - 0.00000000172 * dblT) * dblT) * dblT) / 24 + udtLocation.dblLongitude / 360
 
         'Subtract the truncated dblGMST to keep the value small
         dblGMST -= Int(dblGMST)
 
         'Convert to mean solar time MST
-        udtTimeIn.blnSecondTime = (dblTime / 0.99726956633) > 1 And dblTime < 1
+        udtTimeIn.blnSecondTime = ((dblFix - Int(dblFix)) / 0.99726956633) > 1 And (dblFix - Int(dblFix)) < 1
 
         'Calculate the true events for LMT and LST
         Dim dblLocal As Double
@@ -108,7 +107,7 @@ ErrorTrap:
         ' 0.50137, plus dblGMST 0.6 gives 1.10137, which wraps to 0.10137 (2.43 h). The
         ' blnSecondTime flag above marks solar fractions between 0.99727 and 1, where the same
         ' sidereal time occurs twice in one day.
-        dblLocal = (dblTime / 0.99726956633) + dblGMST
+        dblLocal = ((dblFix - Int(dblFix)) / 0.99726956633) + dblGMST
         dblLocal -= Int(dblLocal)
 
         clsDMS.ToDMS(dblLocal * 24, udtTimeIn.udtDms, True)
