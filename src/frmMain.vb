@@ -75,6 +75,7 @@ Partial Friend Class frmMain
 	Private isChangingLanguage As Boolean
 
 	Private udtDesignBounds As New Dictionary(Of Control, Rectangle)
+	Private udtDesignSize As Size
 
 	''' <summary>
 	''' Sets every caption of the main window from strTexts in intLanguage and fills cboLanguage
@@ -121,18 +122,18 @@ Partial Friend Class frmMain
 	End Sub
 
 	''' <summary>
-	''' Scales every control from its designer bounds to the client size, as the dialogs' MyRedraw
-	''' do, mirrored in right-to-left mode.
+	''' Scales every control from its bounds when the window was first shown to the client size,
+	''' as the dialogs' MyRedraw do, mirrored in right-to-left mode.
 	''' </summary>
 	Private Sub MyRedraw()
 		Dim size As Double
+		Dim thisfont As System.Drawing.Font
 		Dim location As System.Drawing.Point
 		Dim objsize As System.Drawing.Size
 
 		If Not Me.Visible Then Exit Sub
-		size = Math.Min(Me.ClientSize.Width / 603, Me.ClientSize.Height / 365)
-		If size < 0.1 Then Exit Sub
 		If udtDesignBounds.Count = 0 Then
+			udtDesignSize = Me.ClientSize
 			For Each ctl As Control In Me.Controls
 				udtDesignBounds.Add(ctl, ctl.Bounds)
 			Next
@@ -143,13 +144,15 @@ Partial Friend Class frmMain
 				udtDesignBounds.Add(ctl, ctl.Bounds)
 			Next
 		End If
-		Me.RightToLeft = If(blnRtl, RightToLeft.Yes, RightToLeft.No)
-		Me.Font = New System.Drawing.Font("Arial", CSng(8 * size))
+		size = Math.Min(Me.ClientSize.Width / udtDesignSize.Width, Me.ClientSize.Height / udtDesignSize.Height)
+		If size < 0.1 Then Exit Sub
+		thisfont = New System.Drawing.Font("Arial", CSng(8 * size))
 		For Each design As KeyValuePair(Of Control, Rectangle) In udtDesignBounds
 			Main.setsize(design.Value.X, design.Value.Y, design.Value.Width, design.Value.Height, size, design.Key.Parent.ClientSize.Width, location, objsize)
 			design.Key.Location = location
 			design.Key.Size = objsize
-			design.Key.Font = Me.Font
+			design.Key.Font = thisfont
+			design.Key.RightToLeft = If(blnRtl, RightToLeft.Yes, RightToLeft.No)
 		Next
 	End Sub
 
