@@ -151,11 +151,11 @@ Friend Class clsLocalTime
                     End If
 
                     'dblFix is equal to intEndLast
-                    If GetTZ >= udtLocation.udtTZ(x).udtDSTEnd.intHour - 1 Then
+                    If GetTZ >= udtLocation.udtTZ(x).udtDSTEnd.intHour Then
                         'The current time is after the hour that daylight saving ends
                         GetTZ = udtLocation.udtTZ(x).dblTZ
 
-                    ElseIf GetTZ <= udtLocation.udtTZ(x).udtDSTEnd.intHour Then
+                    ElseIf GetTZ <= udtLocation.udtTZ(x).udtDSTEnd.intHour - 1 Then
                         'The current time is before the hour that daylight saving ends
                         GetTZ = udtLocation.udtTZ(x).dblTZ + 1
 

@@ -34,6 +34,16 @@ Public Class CalendarTests
     End Sub
 
     <Fact>
+    Public Sub GregorianReformFollowsJulian4October1582()
+        Dim blnValid As Boolean = True
+        Dim lngFix As Integer = New clsGregorian().gregorian_fixed(NewDate(Main.DateType.gregorian, 1582, 10, 15), blnValid)
+        Dim udtOut As Main.MyDate
+        Call New clsJulian().fixed_julian(lngFix - 1, udtOut, blnValid)
+        Assert.Equal({1582S, 10S, 4S}, {udtOut.intYear, udtOut.intMonth, udtOut.intDateOfMonth})
+        Assert.True(blnValid)
+    End Sub
+
+    <Fact>
     Public Sub JulianCalendarIsThirteenDaysBehindIn2000()
         Dim blnValid As Boolean = True
         Dim objJulian As New clsJulian
