@@ -1,0 +1,63 @@
+' The astronomy data resources, read and evaluated by the program's own classes (Meeus,
+' Astronomical Algorithms, examples 25.a, 32.a and 47.a).
+Public Class AstronomyTests
+
+    Private Shared Function FixFromJDE(ByVal dblJDE As Double) As Double
+        MainWindowTests.StartedMainWindow()
+        Return New clsJDE().jde_fixed(dblJDE, True)
+    End Function
+
+    <Fact>
+    Public Sub VenusHeliocentricPosition()
+        Dim dblL, dblB, dblR As Double
+        Dim blnValid As Boolean
+        Call New clsPlanet().HelioPlanet("Venus", FixFromJDE(2448976.5), dblL, dblB, dblR, blnValid)
+        Assert.True(blnValid)
+        Assert.Equal(26.1143, dblL, 3)
+        Assert.Equal(-2.6207, dblB, 3)
+        Assert.Equal(0.7246, dblR / 149597870, 4)
+    End Sub
+
+    <Fact>
+    Public Sub MoonGeocentricPosition()
+        Dim udtMoon As Main.HBody
+        Dim blnValid As Boolean
+        Call New clsHBody().TrueHBody("Moon", FixFromJDE(2448724.5), udtMoon, blnValid)
+        Assert.True(blnValid)
+        Assert.InRange(udtMoon.EclLong, 133.16, 133.18)
+        Assert.InRange(udtMoon.EclDecl, -3.24, -3.22)
+        Assert.InRange(udtMoon.DistanceGeo, 368405, 368415)
+    End Sub
+
+    <Fact>
+    Public Sub SunApparentPosition()
+        Dim udtSun As Main.HBody
+        Dim blnValid As Boolean
+        Call New clsHBody().TrueHBody("Sun", FixFromJDE(2448908.5), udtSun, blnValid)
+        Assert.True(blnValid)
+        Assert.InRange(udtSun.RAGeo, 198.37, 198.39)
+        Assert.InRange(udtSun.DeclGeo, -7.795, -7.775)
+    End Sub
+
+    <Fact>
+    Public Sub SiriusNearItsCataloguePosition()
+        Dim udtStar As Main.HBody
+        Dim blnValid As Boolean
+        Call New clsHBody().TrueHBody("Sirius", FixFromJDE(2451545.0), udtStar, blnValid)
+        Assert.True(blnValid)
+        Assert.InRange(udtStar.RAGeo, 101.26, 101.31)
+        Assert.InRange(udtStar.DeclGeo, -16.74, -16.69)
+    End Sub
+
+    <Fact>
+    Public Sub DeltaTFromTheModernAndHistoricalTables()
+        Dim blnValid As Boolean
+        Dim objDeltaT As New clsDeltaT
+        Assert.InRange(objDeltaT.DeltaT(726468.0, blnValid), 56.5, 57.5)
+        Assert.True(blnValid)
+        Assert.InRange(objDeltaT.DeltaT(365060.0, blnValid), 1500.0, 1700.0)
+        ' 2009.0 and after read the 2008 and 2010 entries.
+        Assert.InRange(objDeltaT.DeltaT(733408.0, blnValid), 65.4, 66.0)
+    End Sub
+
+End Class
