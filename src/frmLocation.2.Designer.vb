@@ -757,7 +757,6 @@ Partial Class frmLocation
 		Me.cboNeighborhood.Name = "cboNeighborhood"
 		Me.cboNeighborhood.RightToLeft = System.Windows.Forms.RightToLeft.No
 		Me.cboNeighborhood.Size = New System.Drawing.Size(145, 22)
-		Me.cboNeighborhood.Sorted = True
 		Me.cboNeighborhood.TabIndex = 0
 		Me.cboNeighborhood.Text = "Center"
 		'

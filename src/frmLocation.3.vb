@@ -127,8 +127,11 @@ Partial Class frmLocation
             End If
         Next i
 
-        'set/display tz for fix (normally current time) 
+        'set/display tz for fix (normally current time); GetTZ reads the zone of udtLocation
+        Dim udtShownLocation As Main.Location = udtLocation
+        udtLocation = udtThisLocation
         txtTZ.Text = loctimeWork.GetTZ(dblFix, blnValid)
+        udtLocation = udtShownLocation
 
         ' The sign is read here, before the next line replaces txtTZ with its absolute value, so
         ' these two lines must stay first.
@@ -160,6 +163,7 @@ Partial Class frmLocation
         If blnAllowChange Then
 
             ' The time zone history is loaded before the city list is rebuilt.
+            udtMyLocation.strCountryState = udtLocationData.udtCountryState(cboCountry.SelectedIndex).strCountryState
             SetTZHistory(udtDate.dblDayNumber, blnValid, udtMyLocation)
 
             cboCity.Items.Clear()
