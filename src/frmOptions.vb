@@ -56,8 +56,9 @@ Friend Class frmOptions
                 End If
                 If CDbl(txtNWitnesses.Text) > lngL Then
                     lblwit.Text = strTexts(448 + intLanguage)
+                Else
+                    lblwit.Text = strTexts(446 + intLanguage) + " " + CStr(lngL)
                 End If
-                lblwit.Text = strTexts(446 + intLanguage) + " " + CStr(lngL)
             End If
         Else
             lblwit.Text = strTexts(452 + intLanguage)

@@ -6,7 +6,9 @@ Public Class DialogTests
 
     ' Runs an action and answers every modal box it opens (MsgBox or MyMsgBox) with the given
     ' result, returning the boxes' texts.
-    Friend Shared Function Answering(ByVal action As Action, Optional ByVal answer As DialogResult = DialogResult.OK) As List(Of String)
+    ' A dialog that is not a message box is handed to drive instead, when one is given.
+    Friend Shared Function Answering(ByVal action As Action, Optional ByVal answer As DialogResult = DialogResult.OK,
+                                     Optional ByVal drive As Action(Of Form) = Nothing) As List(Of String)
         Dim texts As New List(Of String)
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick,
@@ -14,8 +16,12 @@ Public Class DialogTests
                 For Each box As Form In Application.OpenForms.Cast(Of Form)().ToList()
                     If box.Modal AndAlso box.Visible Then
                         Dim field As FieldInfo = box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                        texts.Add(If(field Is Nothing, Main.strMsgBox, CStr(field.GetValue(box))))
-                        box.DialogResult = answer
+                        If drive IsNot Nothing AndAlso field Is Nothing AndAlso Not TypeOf box Is MyMsgBox Then
+                            drive(box)
+                        Else
+                            texts.Add(If(field Is Nothing, Main.strMsgBox, CStr(field.GetValue(box))))
+                            box.DialogResult = answer
+                        End If
                     End If
                 Next
             End Sub
@@ -28,8 +34,9 @@ Public Class DialogTests
         Return texts
     End Function
 
-    Private Shared Function Opened(Of T As Form)(ByVal dialog As T) As T
+    Private Shared Function Opened(Of T As Form)(ByVal getDialog As Func(Of T)) As T
         MainWindowTests.StartedMainWindow()
+        Dim dialog As T = getDialog()
         dialog.Show()
         Application.DoEvents()
         Return dialog
@@ -37,7 +44,7 @@ Public Class DialogTests
 
     <Fact>
     Public Sub DateDialogSetsTheDateAndRefusesImpossibleDates()
-        Dim f As frmDate = Opened(LunaCal.My.MyProject.Forms.frmDate)
+        Dim f As frmDate = Opened(Function() LunaCal.My.MyProject.Forms.frmDate)
         f.cboType.SelectedIndex = Main.DateType.gregorian
         f.txtYear.Text = "2024"
         f.cboMonth.SelectedIndex = 1
@@ -60,7 +67,7 @@ Public Class DialogTests
 
     <Fact>
     Public Sub TimeDialogSetsTheTimeAndRefusesAnHourOutOfRange()
-        Dim f As frmTime = Opened(LunaCal.My.MyProject.Forms.frmTime)
+        Dim f As frmTime = Opened(Function() LunaCal.My.MyProject.Forms.frmTime)
         f.cboTimeType.SelectedIndex = Main.TimeType.utc
         f.opt24Hr.Checked = True
         f.txtHours.Text = "24"
@@ -76,7 +83,7 @@ Public Class DialogTests
 
     <Fact>
     Public Sub LocationDialogSetsThePlaceAndRefusesLatitude95()
-        Dim f As frmLocation = Opened(LunaCal.My.MyProject.Forms.frmLocation)
+        Dim f As frmLocation = Opened(Function() LunaCal.My.MyProject.Forms.frmLocation)
         f.cboCountry.SelectedIndex = 1
         Assert.Equal("London", f.cboCity.Text)
         Assert.Equal("51", f.txtLatDeg.Text)
@@ -87,10 +94,120 @@ Public Class DialogTests
         Assert.Empty(Answering(AddressOf f.cmdOK.PerformClick))
         Assert.Equal("Greenwich", Main.udtLocation.strNeighborhood(0))
         Assert.Equal(51.48, Main.udtLocation.dblLatitude, 2)
-        Dim f2 As frmLocation = Opened(LunaCal.My.MyProject.Forms.frmLocation)
+        Dim f2 As frmLocation = Opened(Function() LunaCal.My.MyProject.Forms.frmLocation)
         Answering(AddressOf f2.cmdDefault.PerformClick)
         Answering(AddressOf f2.cmdOK.PerformClick)
         Assert.Equal("Temple Mount", Main.udtLocation.strNeighborhood(0))
+        f2.Hide()
+    End Sub
+
+    <Fact>
+    Public Sub WeatherDialogEnablesByBasisAndSetsTheWeather()
+        Dim f As frmWeather = Opened(Function() LunaCal.My.MyProject.Forms.frmWeather)
+        f.cboBasis.SelectedIndex = Main.WeatherBasis.fixedw
+        Assert.True(f.txtTM.Enabled)
+        Assert.False(f.txtTD.Enabled)
+        f.cboBasis.SelectedIndex = Main.WeatherBasis.manual
+        Assert.True(f.txtTD.Enabled)
+        f.txtTM.Text = "80"
+        Assert.Contains(Main.strTexts(552), Answering(AddressOf f.cmdOK.PerformClick).Single())
+        f.cboBasis.SelectedIndex = Main.WeatherBasis.fixedw
+        f.txtTM.Text = "20"
+        f.txtPM.Text = "1000"
+        f.txtHM.Text = "40"
+        Assert.Empty(Answering(AddressOf f.cmdOK.PerformClick))
+        Assert.Equal(Main.WeatherBasis.fixedw, Main.udtWeather.udtBasis)
+        Assert.Equal(20.0, Main.udtWeather.udtClimate.udtTemperature.dblMean)
+        Dim udtNow As Main.WeatherNow
+        LunaCal.My.MyProject.Forms.frmWeather.GetWeatherNow(Main.dblDate + 0.5, udtNow, True)
+        Assert.Equal(1000.0, udtNow.dblPressure)
+    End Sub
+
+    <Fact>
+    Public Sub ObserverDialogReturnsOkOnAChangeAndRefusesAWrongLevel()
+        Dim f As frmObserver = Opened(Function() LunaCal.My.MyProject.Forms.frmObserver)
+        f.optPersonal.Checked = True
+        f.txtLevel.Text = "high"
+        Assert.Contains(Main.strTexts(402), Answering(AddressOf f.cmdOK.PerformClick).Single())
+        f.txtLevel.Text = "1.5"
+        Assert.Empty(Answering(AddressOf f.cmdOK.PerformClick))
+        Assert.Equal(DialogResult.OK, f.DialogResult)
+        Assert.False(Main.udtObserver.blnOverall)
+        Assert.Equal(1.5, Main.udtObserver.dblLevel)
+        Assert.Contains("1.50", f.WriteObserver(True))
+    End Sub
+
+    <Fact>
+    Public Sub OptionsDialogFollowsTheWitnessesAndSetsThePrecision()
+        Dim f As frmOptions = Opened(Function() LunaCal.My.MyProject.Forms.frmOptions)
+        f.chkWomen.Checked = False
+        f.txtPopulation.Text = "700000"
+        f.txtNWitnesses.Text = "2"
+        Assert.Equal(Main.strTexts(446) & " 16", f.lblwit.Text)
+        f.txtNWitnesses.Text = "20"
+        Assert.Equal(Main.strTexts(448), f.lblwit.Text)
+        f.txtNWitnesses.Text = "many"
+        Assert.Contains(Main.strTexts(454), Answering(AddressOf f.cmdOK.PerformClick).Single())
+        f.txtNWitnesses.Text = "2"
+        f.opt2.Checked = True
+        Assert.Empty(Answering(AddressOf f.cmdOK.PerformClick))
+        Assert.Equal(2, Main.lngPrecision)
+        f = Opened(Function() LunaCal.My.MyProject.Forms.frmOptions)
+        f.opt0.Checked = True
+        Answering(AddressOf f.cmdOK.PerformClick)
+        Assert.Equal(0, Main.lngPrecision)
+    End Sub
+
+    <Fact>
+    Public Sub CriterionDialogRulesAndTheMainWindowLabel()
+        Dim f As frmCriterion = Opened(Function() LunaCal.My.MyProject.Forms.frmCriterion)
+        Dim strError As String = ""
+        f.cboType.SelectedIndex = 0
+        f.cboMoonBright.SelectedIndex = 0
+        f.cboFrom.SelectedIndex = 2
+        f.cboWhen.SelectedIndex = 1
+        f.txtWhen.Text = "90"
+        Assert.True(f.Evaluate(strError))
+        Assert.Contains(Main.strTexts(100), strError)
+        Assert.Contains(Main.strTexts(106), strError)
+        Answering(AddressOf f.cmdCancel.PerformClick)
+        Dim window As frmMain = MainWindowTests.StartedMainWindow()
+        window.optBody.Checked = True
+        MainWindowTests.Choose(window, 1, 10)
+        Answering(AddressOf window.cmdCriterion.PerformClick, drive:=
+            Sub(box)
+                Dim dialog As frmCriterion = DirectCast(box, frmCriterion)
+                dialog.cboType.SelectedIndex = 5
+                dialog.cmdOK.PerformClick()
+            End Sub)
+        Assert.Equal(5S, Main.udtCriterion.intType)
+        Assert.EndsWith(Main.strTexts(876), window.lblCriterion.Text)
+        Answering(AddressOf window.cmdCriterion.PerformClick, drive:=
+            Sub(box)
+                DirectCast(box, frmCriterion).cboType.SelectedIndex = 2
+                DirectCast(box, frmCriterion).cmdOK.PerformClick()
+            End Sub)
+        Assert.EndsWith(Main.strTexts(870), window.lblCriterion.Text)
+    End Sub
+
+    <Fact>
+    Public Sub CancelAfterAChangeAsksAndKeepsTheOldTime()
+        Dim f As frmTime = Opened(Function() LunaCal.My.MyProject.Forms.frmTime)
+        Dim intHour As Short = Main.udtTime.udtDms.intDegreesHours
+        f.txtHours.Text = CStr((intHour + 1) Mod 24)
+        Main.intLanguage = 1
+        Main.blnRtl = True
+        Try
+            Assert.Equal({Main.strTexts(19)}, Answering(AddressOf f.cmdCancel.PerformClick, DialogResult.Cancel))
+            Assert.True(f.Visible)
+            Assert.Equal(RightToLeft.Yes, LunaCal.My.MyProject.Forms.MyMsgBox.RightToLeft)
+        Finally
+            Main.intLanguage = 0
+            Main.blnRtl = False
+        End Try
+        Assert.Equal({Main.strTexts(18)}, Answering(AddressOf f.cmdCancel.PerformClick, DialogResult.OK))
+        Assert.False(f.Visible)
+        Assert.Equal(intHour, Main.udtTime.udtDms.intDegreesHours)
     End Sub
 
 End Class
