@@ -57,7 +57,7 @@ Friend Class frmGraph
 
 	Friend Sub DrawProb(ByRef strHBody As String, Optional ByRef blnClear As Boolean = True, Optional ByRef dblYPosMin As Double = 0)
 		'makes graph of probability of visibility for current day
-		'strHBody is either "Moon", "Sun", "Mercury", "Venus", "Mars", "Jupiter", "Saturn" or a star
+		'strHBody is the body's name as cboOption shows it; TranslateHBody gives the internal name
 		Dim blnExtended, bln24Hr, blnNoRise, blnEvening, blnInvisible, blnDATA As Boolean
 		Dim Time As New clsHBody
 		Dim localtime As New clsLocalTime
@@ -83,10 +83,10 @@ Friend Class frmGraph
 		ReDim udtObj(bcv).dblT(5)
 		ReDim udtObj(bcv).MAL(5)
 		ReDim udtObj(bcv).MAZ(5)
-		Time.Visibility(strHBody, lngFix, blnEvening, dblAlt, udtObj(bcv).dblT, blnExtended, blnInvisible, dblT5, blnDATA, udtVisibilitySave(bcv).blnTopo, udtVisibilitySave(bcv).blnTopo, blnNoRise, (lngMoonCalcMode = 3), False)
+		Time.Visibility(frmMain.TranslateHBody(strHBody), lngFix, blnEvening, dblAlt, udtObj(bcv).dblT, blnExtended, blnInvisible, dblT5, blnDATA, udtVisibilitySave(bcv).blnTopo, udtVisibilitySave(bcv).blnTopo, blnNoRise, (lngMoonCalcMode = 3), False)
 		If Not blnDATA Then Exit Sub
 
-		Call CalcCurve(strHBody, lngFix, udtObj, bcv, blnEvening, intStep)
+		Call CalcCurve(frmMain.TranslateHBody(strHBody), lngFix, udtObj, bcv, blnEvening, intStep)
 
 		dblMin = MyMin(udtObj(bcv).MAL, udtObj(bcv).intN)
 		dblMax = MyMax(udtObj(bcv).MAL, udtObj(bcv).intN)
@@ -123,7 +123,7 @@ Friend Class frmGraph
 
 	Friend Sub LightCurve(ByRef strHBody As String)
 		'makes curve of brightness of "body" (given by strHBody) for current evening
-		'strHBody is either "Moon", "Sun", "Mercury", "Venus", "Mars", "Jupiter", "Saturn" or a star
+		'strHBody is the body's name as cboOption shows it; TranslateHBody gives the internal name
 		Dim blnAverTimeSave, blnEvening, blnDATA As Boolean
 		Dim Time As New clsHBody
 		Dim localtime As New clsLocalTime
@@ -147,7 +147,7 @@ Friend Class frmGraph
 		'Record current Date and Time
 		lngFix = frmDate.ToLngDate(dblDate + dblTime, blnDATA)
 
-		Call CalcCurve(strHBody, lngFix, udtObj, CShort(frmMain.cboOption.SelectedIndex), blnEvening, intStep)
+		Call CalcCurve(frmMain.TranslateHBody(strHBody), lngFix, udtObj, CShort(frmMain.cboOption.SelectedIndex), blnEvening, intStep)
 		dblMin = MyMin(udtObj(frmMain.cboOption.SelectedIndex).MAL, udtObj(frmMain.cboOption.SelectedIndex).intN)
 		dblMax = MyMax(udtObj(frmMain.cboOption.SelectedIndex).MAL, udtObj(frmMain.cboOption.SelectedIndex).intN)
 		dblYMin = MyMin(udtObj(frmMain.cboOption.SelectedIndex).MAZ, udtObj(frmMain.cboOption.SelectedIndex).intN)
