@@ -135,7 +135,7 @@ Partial Friend Class clsMoon
                 ElseIf strBody = "Sun" Then
                     FirstVisible = strTexts(970 + intLanguage)
                 Else
-                    FirstVisible = strBody
+                    FirstVisible = frmMain.UnTranslateHBody(strBody)
                 End If
 
                 'Important elements
@@ -581,7 +581,7 @@ Partial Friend Class clsMoon
                         ElseIf blnLuminary Then
                             FirstVisible = FirstVisible & strTexts(1060 + intLanguage) & strBody
                         Else
-                            FirstVisible = FirstVisible & strLanguage(strBody, strBody)
+                            FirstVisible = FirstVisible & strLanguage(strBody, frmMain.UnTranslateHBody(strBody))
                         End If
 
                         FirstVisible = FirstVisible & strTexts(1062 + intLanguage) & strTimes(1) & ", "
@@ -649,7 +649,7 @@ Partial Friend Class clsMoon
                             ElseIf blnLuminary Then
                                 FirstVisible = FirstVisible & strTexts(1060 + intLanguage)
                             Else
-                                FirstVisible = FirstVisible & strLanguage(strBody, strBody)
+                                FirstVisible = FirstVisible & strLanguage(strBody, frmMain.UnTranslateHBody(strBody))
                             End If
                             FirstVisible = FirstVisible & strTexts(1086 + intLanguage)
                             If dblMoonset < dblArray(3) And blnRising Then FirstVisible = FirstVisible & strTexts(1088 + intLanguage)
@@ -708,7 +708,7 @@ Partial Friend Class clsMoon
                         ElseIf blnLuminary Then
                             FirstVisible = FirstVisible & strTexts(1060 + intLanguage)
                         Else
-                            FirstVisible = FirstVisible & strLanguage(" " & strBody, strBody)
+                            FirstVisible = FirstVisible & strLanguage(" " & strBody, frmMain.UnTranslateHBody(strBody))
                         End If
                         ' This literal match fires only when strSubFull equals exactly this
                         ' text, which happens only in the language whose strTexts entry has
@@ -731,7 +731,7 @@ Partial Friend Class clsMoon
                         ElseIf blnLuminary Then
                             FirstVisible = FirstVisible & strTexts(1060 + intLanguage)
                         Else
-                            FirstVisible = FirstVisible & strLanguage(strBody, strBody)
+                            FirstVisible = FirstVisible & strLanguage(strBody, frmMain.UnTranslateHBody(strBody))
                         End If
 
                         FirstVisible = FirstVisible & strTexts(1062 + intLanguage) & strTimes(1) & ", "
@@ -789,7 +789,7 @@ Partial Friend Class clsMoon
                             ElseIf blnLuminary Then
                                 FirstVisible = FirstVisible & strTexts(1060 + intLanguage)
                             Else
-                                FirstVisible = FirstVisible & strLanguage(strBody, strBody)
+                                FirstVisible = FirstVisible & strLanguage(strBody, frmMain.UnTranslateHBody(strBody))
                             End If
                             FirstVisible = FirstVisible & strTexts(1086 + intLanguage)
                             If dblMoonset < dblArray(3) And blnRising Then FirstVisible = FirstVisible & strTexts(1088 + intLanguage)
