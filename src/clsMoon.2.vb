@@ -176,14 +176,15 @@ Partial Friend Class clsMoon
                 If Not blnCrescent Then
                     ' When dblArray(2) does not come after dblArray(1), only dblArray(3) is
                     ' reported. Otherwise both pairs are listed, and the closing time is
-                    ' capped at dblMoonset when that comes first.
+                    ' capped at dblMoonset when the body sets (blnNewMoon holds the first
+                    ' RiseSet's never-sets flag) and that comes first.
                     If dblArray(2) <= dblArray(1) Then
                         intScanCode = 2
                         strTimes(2) = strTime(dblArray(3), strY28, False, True, True, False)
                     Else
                         strTimes(2) = strTime(dblArray(1), strY28, False, True, True, False)
                         strTimes(3) = strTime(dblArray(2), strY28, False, True, True, False)
-                        If dblMoonset < dblArray(3) Then
+                        If dblMoonset < dblArray(3) And Not blnNewMoon Then
                             strTimes(4) = strTime(dblMoonset, strY28, False, True, True, False)
                         Else
                             strTimes(4) = strTime(dblArray(3), strY28, False, True, True, False)
