@@ -332,10 +332,9 @@ ErrHandler:
 			Case 6
 				Me.lblOutput3.Text = udtHB.EquatorialCoordinates("Sun", blnValid)
 			Case 7
+				lngGraphType = lngPlotMode
 				Me.lblOutput3.Text = udtMoon.FirstVisible("Sun", dblDate + dblTime, False, True, blnValid, 0, False)
 			Case 8
-				' Only indexes 8 and 9 set lngGraphType before FirstVisible, and index 7 leaves it
-				' unchanged.
 				lngGraphType = 3
 				Me.lblOutput3.Text = udtMoon.FirstVisible("Sun", dblDate + dblTime, False, True, blnValid, 1, False)
 			Case 9
