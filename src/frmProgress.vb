@@ -2,7 +2,8 @@ Option Strict Off
 Option Explicit On
 
 ''' <summary>
-''' Shows lblMessage while a long computation runs (clsHBody.Visibility).
+''' Shows lblMessage while a long computation runs (clsHBody.Visibility). Refresh lets the window
+''' paint at once, as the computation holds the message loop until it ends.
 ''' </summary>
 Friend Class frmProgress
 	Inherits System.Windows.Forms.Form
@@ -18,6 +19,11 @@ Friend Class frmProgress
 		Me.ClientSize = New System.Drawing.Size(260, 50)
 		lblMessage.SetBounds(12, 16, 236, 20)
 		Me.Controls.Add(lblMessage)
+	End Sub
+
+	Public Overrides Sub Refresh()
+		MyBase.Refresh()
+		Application.DoEvents()
 	End Sub
 
 End Class
