@@ -135,7 +135,7 @@ Partial Friend Class clsMoon
                 ElseIf strBody = "Sun" Then
                     FirstVisible = strTexts(970 + intLanguage)
                 Else
-                    FirstVisible = strBody
+                    FirstVisible = frmMain.UnTranslateHBody(strBody)
                 End If
 
                 'Important elements
@@ -176,14 +176,15 @@ Partial Friend Class clsMoon
                 If Not blnCrescent Then
                     ' When dblArray(2) does not come after dblArray(1), only dblArray(3) is
                     ' reported. Otherwise both pairs are listed, and the closing time is
-                    ' capped at dblMoonset when that comes first.
+                    ' capped at dblMoonset when the body sets (blnNewMoon holds the first
+                    ' RiseSet's never-sets flag) and that comes first.
                     If dblArray(2) <= dblArray(1) Then
                         intScanCode = 2
                         strTimes(2) = strTime(dblArray(3), strY28, False, True, True, False)
                     Else
                         strTimes(2) = strTime(dblArray(1), strY28, False, True, True, False)
                         strTimes(3) = strTime(dblArray(2), strY28, False, True, True, False)
-                        If dblMoonset < dblArray(3) Then
+                        If dblMoonset < dblArray(3) And Not blnNewMoon Then
                             strTimes(4) = strTime(dblMoonset, strY28, False, True, True, False)
                         Else
                             strTimes(4) = strTime(dblArray(3), strY28, False, True, True, False)
@@ -581,7 +582,7 @@ Partial Friend Class clsMoon
                         ElseIf blnLuminary Then
                             FirstVisible = FirstVisible & strTexts(1060 + intLanguage) & strBody
                         Else
-                            FirstVisible = FirstVisible & strLanguage(strBody, strBody)
+                            FirstVisible = FirstVisible & strLanguage(strBody, frmMain.UnTranslateHBody(strBody))
                         End If
 
                         FirstVisible = FirstVisible & strTexts(1062 + intLanguage) & strTimes(1) & ", "
@@ -649,7 +650,7 @@ Partial Friend Class clsMoon
                             ElseIf blnLuminary Then
                                 FirstVisible = FirstVisible & strTexts(1060 + intLanguage)
                             Else
-                                FirstVisible = FirstVisible & strLanguage(strBody, strBody)
+                                FirstVisible = FirstVisible & strLanguage(strBody, frmMain.UnTranslateHBody(strBody))
                             End If
                             FirstVisible = FirstVisible & strTexts(1086 + intLanguage)
                             If dblMoonset < dblArray(3) And blnRising Then FirstVisible = FirstVisible & strTexts(1088 + intLanguage)
@@ -708,7 +709,7 @@ Partial Friend Class clsMoon
                         ElseIf blnLuminary Then
                             FirstVisible = FirstVisible & strTexts(1060 + intLanguage)
                         Else
-                            FirstVisible = FirstVisible & strLanguage(" " & strBody, strBody)
+                            FirstVisible = FirstVisible & strLanguage(" " & strBody, frmMain.UnTranslateHBody(strBody))
                         End If
                         ' This literal match fires only when strSubFull equals exactly this
                         ' text, which happens only in the language whose strTexts entry has
@@ -731,7 +732,7 @@ Partial Friend Class clsMoon
                         ElseIf blnLuminary Then
                             FirstVisible = FirstVisible & strTexts(1060 + intLanguage)
                         Else
-                            FirstVisible = FirstVisible & strLanguage(strBody, strBody)
+                            FirstVisible = FirstVisible & strLanguage(strBody, frmMain.UnTranslateHBody(strBody))
                         End If
 
                         FirstVisible = FirstVisible & strTexts(1062 + intLanguage) & strTimes(1) & ", "
@@ -789,7 +790,7 @@ Partial Friend Class clsMoon
                             ElseIf blnLuminary Then
                                 FirstVisible = FirstVisible & strTexts(1060 + intLanguage)
                             Else
-                                FirstVisible = FirstVisible & strLanguage(strBody, strBody)
+                                FirstVisible = FirstVisible & strLanguage(strBody, frmMain.UnTranslateHBody(strBody))
                             End If
                             FirstVisible = FirstVisible & strTexts(1086 + intLanguage)
                             If dblMoonset < dblArray(3) And blnRising Then FirstVisible = FirstVisible & strTexts(1088 + intLanguage)
