@@ -151,6 +151,8 @@ Public Class MainWindowTests
             Assert.Contains("Greenwich", f.lblLocation.Text)
         End Using
         IO.File.Delete("Curloc.txt")
+        StartedMainWindow().GetLastLocation(Main.udtDate.dblDayNumber)
+        Assert.Equal("Temple Mount", Main.udtLocation.strNeighborhood(0))
     End Sub
 
     <Fact>
