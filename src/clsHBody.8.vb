@@ -47,13 +47,13 @@ Partial Friend Class clsHBody
         If blnNoSet Then
             ' Every text id steps by 2 (742, 744, 746 ...), so intLanguage must stay 0 or 1. With
             ' 2, 742 + 2 would read the entry for 744.
-            Rise = strTexts(742 + intLanguage) & strHBody & strTexts(744 + intLanguage) & Chr(13) & Chr(10) & _
+            Rise = strTexts(742 + intLanguage) & frmMain.UnTranslateHBody(strHBody) & strTexts(744 + intLanguage) & Chr(13) & Chr(10) & _
                 strTexts(746 + intLanguage)
         ElseIf blnNoRise Then
-            Rise = strTexts(748 + intLanguage) & strHBody & strTexts(750 + intLanguage) _
+            Rise = strTexts(748 + intLanguage) & frmMain.UnTranslateHBody(strHBody) & strTexts(750 + intLanguage) _
                 & Chr(13) & Chr(10) & strTexts(752 + intLanguage)
         Else
-            Rise = strTexts(754 + intLanguage) & strHBody & strTexts(756 + intLanguage)
+            Rise = strTexts(754 + intLanguage) & frmMain.UnTranslateHBody(strHBody) & strTexts(756 + intLanguage)
         End If
         'Write for PreCision hours
         frmMain.ToDateTime(CorrectTime(dblT, lngPrecision), udtOutDate, udtDate.enmDateType, _
@@ -67,12 +67,12 @@ Partial Friend Class clsHBody
             If blnValid = False Then Exit Function
             If blnNoSet Then
                 Rise = Rise & Chr(13) & Chr(10) & strTexts(758 + intLanguage) _
-                    & strHBody & strTexts(760 + intLanguage) & Chr(13) & Chr(10) & strTexts(746 + intLanguage)
+                    & frmMain.UnTranslateHBody(strHBody) & strTexts(760 + intLanguage) & Chr(13) & Chr(10) & strTexts(746 + intLanguage)
             ElseIf blnNoRise Then
-                Rise = Rise & Chr(13) & Chr(10) & strTexts(762 + intLanguage) & strHBody _
+                Rise = Rise & Chr(13) & Chr(10) & strTexts(762 + intLanguage) & frmMain.UnTranslateHBody(strHBody) _
                     & strTexts(764 + intLanguage) & Chr(13) & Chr(10) & strTexts(752 + intLanguage)
             Else
-                Rise = Rise & Chr(13) & Chr(10) & strTexts(766 + intLanguage) & strHBody & strTexts(768 + intLanguage)
+                Rise = Rise & Chr(13) & Chr(10) & strTexts(766 + intLanguage) & frmMain.UnTranslateHBody(strHBody) & strTexts(768 + intLanguage)
             End If
             'Write PreCision worth of information
             frmMain.ToDateTime(CorrectTime(dblT, lngPrecision - 1), udtOutDate, udtDate.enmDateType, _
@@ -86,12 +86,12 @@ Partial Friend Class clsHBody
                 If blnValid = False Then Exit Function
                 If blnNoSet Then
                     Rise = Rise & Chr(13) & Chr(10) & strTexts(770 + intLanguage) _
-                        & strHBody & strTexts(772 + intLanguage) & Chr(13) & Chr(10) & strTexts(746 + intLanguage)
+                        & frmMain.UnTranslateHBody(strHBody) & strTexts(772 + intLanguage) & Chr(13) & Chr(10) & strTexts(746 + intLanguage)
                 ElseIf blnNoRise Then
-                    Rise = Rise & Chr(13) & Chr(10) & strTexts(774 + intLanguage) & strHBody _
+                    Rise = Rise & Chr(13) & Chr(10) & strTexts(774 + intLanguage) & frmMain.UnTranslateHBody(strHBody) _
                         & strTexts(776 + intLanguage) & Chr(13) & Chr(10) & strTexts(752 + intLanguage)
                 Else
-                    Rise = Rise & Chr(13) & Chr(10) & strTexts(778 + intLanguage) & strHBody _
+                    Rise = Rise & Chr(13) & Chr(10) & strTexts(778 + intLanguage) & frmMain.UnTranslateHBody(strHBody) _
                         & strTexts(780 + intLanguage)
                 End If
                 frmMain.ToDateTime(CorrectTime(dblT, lngPrecision - 1), udtOutDate, udtDate.enmDateType, _
@@ -155,13 +155,13 @@ clsError:
         If blnValid = False Then Exit Function
         ' As in Rise, the never-sets text wins over the never-rises text.
         If blnNoSet Then
-            HBSet = strTexts(742 + intLanguage) & strHBody & strTexts(744 + intLanguage) & Chr(13) & Chr(10) & _
+            HBSet = strTexts(742 + intLanguage) & frmMain.UnTranslateHBody(strHBody) & strTexts(744 + intLanguage) & Chr(13) & Chr(10) & _
                 strTexts(746 + intLanguage)
         ElseIf blnNoRise Then
-            HBSet = strTexts(748 + intLanguage) & strHBody & strTexts(750 + intLanguage) _
+            HBSet = strTexts(748 + intLanguage) & frmMain.UnTranslateHBody(strHBody) & strTexts(750 + intLanguage) _
                 & Chr(13) & Chr(10) & strTexts(752 + intLanguage)
         Else
-            HBSet = strTexts(782 + intLanguage) & strHBody & strTexts(784 + intLanguage)
+            HBSet = strTexts(782 + intLanguage) & frmMain.UnTranslateHBody(strHBody) & strTexts(784 + intLanguage)
         End If
         'Write for PreCision hours
         frmMain.ToDateTime(CorrectTime(dblT, lngPrecision), udtOutDate, udtDate.enmDateType, _
@@ -174,12 +174,12 @@ clsError:
             Call RiseSet(strHBody, lngDate, True, dblT, True, blnNoRise, blnNoSet, blnValid, 0, False, dblHeigth)
             If blnNoSet Then
                 HBSet = HBSet & Chr(13) & Chr(10) & strTexts(758 + intLanguage) _
-                    & strHBody & strTexts(760 + intLanguage) & Chr(13) & Chr(10) & strTexts(746 + intLanguage)
+                    & frmMain.UnTranslateHBody(strHBody) & strTexts(760 + intLanguage) & Chr(13) & Chr(10) & strTexts(746 + intLanguage)
             ElseIf blnNoRise Then
-                HBSet = HBSet & Chr(13) & Chr(10) & strTexts(762 + intLanguage) & strHBody _
+                HBSet = HBSet & Chr(13) & Chr(10) & strTexts(762 + intLanguage) & frmMain.UnTranslateHBody(strHBody) _
                     & strTexts(764 + intLanguage) & Chr(13) & Chr(10) & strTexts(752 + intLanguage)
             Else
-                HBSet = HBSet & Chr(13) & Chr(10) & strTexts(786 + intLanguage) & strHBody & strTexts(768 + intLanguage)
+                HBSet = HBSet & Chr(13) & Chr(10) & strTexts(786 + intLanguage) & frmMain.UnTranslateHBody(strHBody) & strTexts(768 + intLanguage)
             End If
             'Write PreCision worth of information
             frmMain.ToDateTime(CorrectTime(dblT, lngPrecision - 1), udtOutDate, udtDate.enmDateType, _
@@ -192,12 +192,12 @@ clsError:
                 If blnValid = False Then Exit Function
                 If blnNoSet Then
                     HBSet = HBSet & Chr(13) & Chr(10) & strTexts(770 + intLanguage) _
-                        & strHBody & strTexts(772 + intLanguage) & Chr(13) & Chr(10) & strTexts(746 + intLanguage)
+                        & frmMain.UnTranslateHBody(strHBody) & strTexts(772 + intLanguage) & Chr(13) & Chr(10) & strTexts(746 + intLanguage)
                 ElseIf blnNoRise Then
-                    HBSet = HBSet & Chr(13) & Chr(10) & strTexts(774 + intLanguage) & strHBody _
+                    HBSet = HBSet & Chr(13) & Chr(10) & strTexts(774 + intLanguage) & frmMain.UnTranslateHBody(strHBody) _
                         & strTexts(776 + intLanguage) & Chr(13) & Chr(10) & strTexts(752 + intLanguage)
                 Else
-                    HBSet = HBSet & Chr(13) & Chr(10) & strTexts(786 + intLanguage) & strHBody _
+                    HBSet = HBSet & Chr(13) & Chr(10) & strTexts(786 + intLanguage) & frmMain.UnTranslateHBody(strHBody) _
                         & strTexts(780 + intLanguage)
                 End If
                 frmMain.ToDateTime(CorrectTime(dblT, lngPrecision - 1), udtOutDate, udtDate.enmDateType, _

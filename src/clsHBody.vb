@@ -45,10 +45,10 @@ Partial Friend Class clsHBody
 			' For language 0 the body name comes before the text; for other languages it comes
 			' after.
 			If intLanguage = 0 Then
-				DistSize = strHBody & strTexts(668 + intLanguage)
+				DistSize = frmMain.UnTranslateHBody(strHBody) & strTexts(668 + intLanguage)
 			Else
 				DistSize = strTexts(668 + intLanguage) & " "
-				DistSize = DistSize & strHBody
+				DistSize = DistSize & frmMain.UnTranslateHBody(strHBody)
 			End If
 			DistSize = DistSize & vbCrLf & strTexts(670 + intLanguage) & " " & VB6.Format(bodyData.DistanceGeo / PARSEC, strFormat(lngPrecision + 1)) & " " & strTexts(672 + intLanguage) & vbCrLf
 			dmsconv.ToDMS(bodyData.ElongationGeo, dmsValue, True)
@@ -60,11 +60,11 @@ Partial Friend Class clsHBody
                 Else
                     DistSize = ""
                 End If
-				DistSize = DistSize & strHBody & strTexts(668 + intLanguage)
+				DistSize = DistSize & frmMain.UnTranslateHBody(strHBody) & strTexts(668 + intLanguage)
 			Else
 				DistSize = strTexts(668 + intLanguage) & " "
 				If strHBody = "Sun" Or strHBody = "Moon" Then DistSize = DistSize & strTexts(666 + intLanguage)
-				DistSize = DistSize & strHBody
+				DistSize = DistSize & frmMain.UnTranslateHBody(strHBody)
 			End If
             DistSize = DistSize & vbCrLf & strTexts(670 + intLanguage) & " " & VB6.Format(bodyData.DistanceGeo, strFormat(lngPrecision + 1)) & " " & strTexts(676 + intLanguage) & vbCrLf
 			dmsconv.ToDMS(bodyData.ElongationGeo, dmsValue, True)
