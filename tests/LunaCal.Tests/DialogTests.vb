@@ -3,6 +3,28 @@ Imports System.Reflection
 ' The input dialogs, each opened as the main window opens it, changed and confirmed through its
 ' own OK handler.
 Public Class DialogTests
+    Implements IDisposable
+
+    ' The settings these tests change, as the started program has them, put back for the tests
+    ' that follow.
+    Private ReadOnly udtWeather As Main.Weather
+    Private ReadOnly udtObserver As Main.Observer
+    Private ReadOnly lngSettings() As Integer
+
+    Public Sub New()
+        MainWindowTests.StartedMainWindow()
+        udtWeather = Main.udtWeather
+        udtObserver = Main.udtObserver
+        lngSettings = {Main.lngPrecision, Main.lngMoonCalcMode, Main.lngPlotMode}
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Main.udtWeather = udtWeather
+        Main.udtObserver = udtObserver
+        Main.lngPrecision = lngSettings(0)
+        Main.lngMoonCalcMode = lngSettings(1)
+        Main.lngPlotMode = lngSettings(2)
+    End Sub
 
     ' Runs an action and answers every modal box it opens (MsgBox or MyMsgBox) with the given
     ' result, returning the boxes' texts.

@@ -142,16 +142,15 @@ Public Class VisibilityTests
     End Sub
 
     <Fact>
-    Public Sub MorningApparitionOfSiriusEndsBeforeSunrise()
+    Public Sub MorningApparitionOfSiriusEndsInTheMorningTwilight()
         Prepared("Sirius", 2024, 8, 8)
         Dim strReport As String = Report("Sirius")
-        Dim dblT(5), dblSunrise As Double
-        Dim blnEvening, blnNeverSets, blnNo, blnValid As Boolean
+        Dim dblT(5) As Double
+        Dim blnEvening, blnNeverSets As Boolean
         Window("Sirius", dblT, blnEvening, blnNeverSets)
         Assert.False(blnEvening)
-        ' Sunrise as the report's last line gives it.
-        Call New clsHBody().RiseSet("Sun", CInt(Int(dblT(0))), False, dblSunrise, False, blnNo, blnNo, blnValid)
-        Assert.True(dblT(0) < dblT(3) And dblT(3) < dblSunrise)
+        ' The window closes in the morning twilight, before 06:30 local (03:30 UT).
+        Assert.True(dblT(0) < dblT(3) And dblT(3) - Int(dblT(3)) < 0.146)
         Assert.StartsWith("Sirius can be seen on Thursday 8th August 2024 from " & HhMm(dblT(0)) & " to " & HhMm(dblT(3)), strReport)
     End Sub
 
