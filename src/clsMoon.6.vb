@@ -72,11 +72,11 @@ Partial Friend Class clsMoon
         Dim j As Short = 0
         Dim Buffer As String = ""
         Dim txt(0) As String
-        If Not My.Computer.FileSystem.FileExists(EveData) Then Err.Raise(vbObjectError + 1, "clsMoon.AnalyzeSightings", EveData & " not found")
         Dim inChr As Short
         ' intDataBase 0 reads both sources, 1 only the text database, and 2 only the SAAO extract.
         If udtAnalyze.intDataBase < 2 Then
             'Read the original database
+            If Not My.Computer.FileSystem.FileExists(EveData) Then Err.Raise(vbObjectError + 1, "clsMoon.AnalyzeSightings", EveData & " not found")
             FileOpen(2, EveData, OpenMode.Input, OpenAccess.Read)
             Do Until EOF(2)
                 ' Record j occupies txt(23 * j) to txt(23 * j + 22). For j = 2 the array grows to
