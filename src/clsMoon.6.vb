@@ -293,8 +293,8 @@ Partial Friend Class clsMoon
                 blnFirstApp = (txt(i + 10) = "Y" And txt(i + 16) <> "" And txt(i + 17) = "Y" And txt(i + 18) = "N" And txt(i + 19) = "N")
                 blnLastApp = (txt(i + 10) = "Y" And txt(i + 11) <> "" And txt(i + 12) = "Y" And txt(i + 13) = "N" And txt(i + 14) = "N" And txt(i + 15) = "N")
                 blnApparition = (txt(i + 10) = "Y" And (txt(i + 13) = "N" Or txt(i + 18) = "N"))
-                blnValid = ((txt(i + 10) = "N" Or txt(i + 11) = "O") And (txt(i + 12) = "Y" And txt(i + 13) = "N" And txt(i + 14) = "N" And txt(i + 15) = "N" Or txt(i + 12) = "Y" And txt(i + 13) = "N" And txt(i + 14) = "N" And txt(i + 15) = "N"))
-                blnSaw = (txt(i + 10) = "O" And (txt(i + 11) = "Y" And txt(i + 12) = "N" And txt(i + 14) = "N" And txt(i + 15) = "N" Or txt(i + 17) = "Y" And txt(i + 18) = "N" And txt(i + 19) = "N"))
+                blnValid = ((txt(i + 10) = "N" Or txt(i + 10) = "O") And (txt(i + 12) = "Y" And txt(i + 13) = "N" And txt(i + 14) = "N" And txt(i + 15) = "N" Or txt(i + 17) = "Y" And txt(i + 18) = "N" And txt(i + 19) = "N"))
+                blnSaw = (txt(i + 10) = "O" And (txt(i + 12) = "Y" And txt(i + 13) = "N" And txt(i + 14) = "N" And txt(i + 15) = "N" Or txt(i + 17) = "Y" And txt(i + 18) = "N" And txt(i + 19) = "N"))
             End If
             ' Options 2 and 9 both need a first and a last sighting; 9 also needs the two times to
             ' lie within 9.5 minutes of each other.
