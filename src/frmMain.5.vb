@@ -350,6 +350,7 @@ errhandler:
         cmdT.Visible = False 'Auxiliary button for debugging
         cmdTable.Visible = False 'Auxiliary button for debugging 2
         cmdRand.Visible = False 'Used to hide random data generation debugging button
+        ran1(gidum, True) 'seeds the generator that cmdRand draws from
 
         Dim blnErrCode As Boolean
         Dim sngTZ As Short
