@@ -72,11 +72,11 @@ Partial Friend Class clsMoon
         Dim j As Short = 0
         Dim Buffer As String = ""
         Dim txt(0) As String
-        If Not My.Computer.FileSystem.FileExists(EveData) Then Err.Raise(vbObjectError + 1, "clsMoon.AnalyzeSightings", EveData & " not found")
         Dim inChr As Short
         ' intDataBase 0 reads both sources, 1 only the text database, and 2 only the SAAO extract.
         If udtAnalyze.intDataBase < 2 Then
             'Read the original database
+            If Not My.Computer.FileSystem.FileExists(EveData) Then Err.Raise(vbObjectError + 1, "clsMoon.AnalyzeSightings", EveData & " not found")
             FileOpen(2, EveData, OpenMode.Input, OpenAccess.Read)
             Do Until EOF(2)
                 ' Record j occupies txt(23 * j) to txt(23 * j + 22). For j = 2 the array grows to
@@ -293,8 +293,8 @@ Partial Friend Class clsMoon
                 blnFirstApp = (txt(i + 10) = "Y" And txt(i + 16) <> "" And txt(i + 17) = "Y" And txt(i + 18) = "N" And txt(i + 19) = "N")
                 blnLastApp = (txt(i + 10) = "Y" And txt(i + 11) <> "" And txt(i + 12) = "Y" And txt(i + 13) = "N" And txt(i + 14) = "N" And txt(i + 15) = "N")
                 blnApparition = (txt(i + 10) = "Y" And (txt(i + 13) = "N" Or txt(i + 18) = "N"))
-                blnValid = ((txt(i + 10) = "N" Or txt(i + 11) = "O") And (txt(i + 12) = "Y" And txt(i + 13) = "N" And txt(i + 14) = "N" And txt(i + 15) = "N" Or txt(i + 12) = "Y" And txt(i + 13) = "N" And txt(i + 14) = "N" And txt(i + 15) = "N"))
-                blnSaw = (txt(i + 10) = "O" And (txt(i + 11) = "Y" And txt(i + 12) = "N" And txt(i + 14) = "N" And txt(i + 15) = "N" Or txt(i + 17) = "Y" And txt(i + 18) = "N" And txt(i + 19) = "N"))
+                blnValid = ((txt(i + 10) = "N" Or txt(i + 10) = "O") And (txt(i + 12) = "Y" And txt(i + 13) = "N" And txt(i + 14) = "N" And txt(i + 15) = "N" Or txt(i + 17) = "Y" And txt(i + 18) = "N" And txt(i + 19) = "N"))
+                blnSaw = (txt(i + 10) = "O" And (txt(i + 12) = "Y" And txt(i + 13) = "N" And txt(i + 14) = "N" And txt(i + 15) = "N" Or txt(i + 17) = "Y" And txt(i + 18) = "N" And txt(i + 19) = "N"))
             End If
             ' Options 2 and 9 both need a first and a last sighting; 9 also needs the two times to
             ' lie within 9.5 minutes of each other.
