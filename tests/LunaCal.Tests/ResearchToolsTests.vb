@@ -171,10 +171,9 @@ Public Class ResearchToolsTests
         Assert.Equal(63.83, dblRows(2000), 2)
     End Sub
 
-    <Fact>
-    Public Sub AnalyzeCriterionFitsTheSightings()
-        ' Seen, not seen and optical crescents at Jerusalem; then the sightings whose first-sighting
-        ' time is given (A and B) are regressed.
+    ' Seen, not seen and optical crescents at Jerusalem; then the sightings whose first-sighting
+    ' time is given (A and B, and any strMoreRows) are regressed. Returns the fit's seven values.
+    Private Shared Function FitSightings(Optional ByVal strMoreRows As String = "") As Dictionary(Of String, Double)
         ' limsightings.txt: five fields a line (date, longitude, latitude, height, note).
         IO.File.WriteAllText("limsightings.txt", String.Join(vbCrLf, {"Seen", "2024-04-09", "2024-08-05", "2024-09-04", "2024-10-04", "2024-11-03",
             "Not Seen", "2024-03-10", "2024-04-08", "2024-10-03", "Optical", "2024-05-08", "2024-07-06", "End"}.Select(
@@ -183,7 +182,7 @@ Public Class ResearchToolsTests
             "A,N,,35.23,31.78,728,,09/04/2024,3,,Y,19:25,Y,N,N,19:50,Y,N,N,N,,," & vbCrLf &
             "B,N,,35.23,31.78,728,,04/10/2024,3,,Y,18:35,Y,N,N,19:00,Y,N,N,N,,," & vbCrLf &
             "C,N,,35.23,31.78,728,,03/10/2024,3,,N,,Y,N,N,,,,,,,," & vbCrLf &
-            "D,N,,35.23,31.78,728,,05/08/2024,3,,Y,,Y,N,N,20:10,Y,N,N,N,,," & vbCrLf)
+            "D,N,,35.23,31.78,728,,05/08/2024,3,,Y,,Y,N,N,20:10,Y,N,N,N,,," & vbCrLf & strMoreRows)
         MainWindowTests.StartedMainWindow()
         Dim frm As frmCriterion = LunaCal.My.MyProject.Forms.frmCriterion
         frm.Show()
@@ -193,12 +192,34 @@ Public Class ResearchToolsTests
             Click(frm.cmdCancel)
             strReport = Assert.Single(a.Messages)
         End Using
-        Dim dblFit As Dictionary(Of String, Double) = Regex.Matches(strReport, "(?m)^(Factor|Optical|Low limit|Range|Offset|Slope|SD) ?(.+?)\r?$").Cast(Of Match)().ToDictionary(Function(m) m.Groups(1).Value, Function(m) CDbl(m.Groups(2).Value))
+        Return Regex.Matches(strReport, "(?m)^(Factor|Optical|Low limit|Range|Offset|Slope|SD) ?(.+?)\r?$").Cast(Of Match)().ToDictionary(Function(m) m.Groups(1).Value, Function(m) CDbl(m.Groups(2).Value))
+    End Function
+
+    <Fact>
+    Public Sub AnalyzeCriterionFitsTheSightings()
+        Dim dblFit As Dictionary(Of String, Double) = FitSightings()
         Assert.Equal(7, dblFit.Count)
         Assert.All(dblFit.Values, Sub(v) Assert.False(Double.IsNaN(v) Or Double.IsInfinity(v)))
         Assert.InRange(dblFit("Factor"), 0.001, 99.999)
         ' Two points fit a line exactly, so only A and B were regressed.
         Assert.Equal(0, dblFit("SD"), 6)
+    End Sub
+
+    <Fact>
+    Public Sub AnalyzeCriterionByLagTimeLeavesOutSightingsOutsideTheLatitudeBand()
+        Dim udtCriterion As Main.CriterionOptions = Main.udtCriterion
+        Main.udtCriterion.intType = 0
+        Main.udtCriterion.intDarkness = Main.udtDarkness.udtDark
+        Try
+            ' Sightings at 37.8° S and 40.7° N lie outside the band, so A and B still fit exactly.
+            Assert.Equal(0, FitSightings(
+                "E,N,,144.96,-37.81,30,,09/05/2024,3,,Y,18:20,Y,N,N,18:50,Y,N,N,N,,," & vbCrLf &
+                "F,N,,-74.0,40.71,10,,09/04/2024,3,,Y,19:40,Y,N,N,20:10,Y,N,N,N,,," & vbCrLf)("SD"), 6)
+        Finally
+            Main.udtCriterion = udtCriterion
+            IO.File.Delete("Curloc.txt")
+            MainWindowTests.StartedMainWindow().GetLastLocation(Main.udtDate.dblDayNumber)
+        End Try
     End Sub
 
     ' About 25000 months from the year 351: some ten minutes under mono, so it runs only when
