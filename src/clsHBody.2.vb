@@ -89,9 +89,9 @@ Partial Class clsHBody
             Case "Mars"
                 dblRadiusKm = 6790
             Case "Jupiter"
-                dblRadiusKm = 116600
+                dblRadiusKm = 142984
             Case "Saturn"
-                dblRadiusKm = 100000
+                dblRadiusKm = 120536
             Case Else
                 '*** Star
                 intI = 0

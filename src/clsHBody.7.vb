@@ -175,7 +175,7 @@ PROC_ERR:
         End If
         If udtHBody.RefrValid = True Then
             sDMS.ToDMS(udtHBody.AltRefr, udtTemp, True)
-            HorizonCoordinates = HorizonCoordinates & strTexts(732 + intLanguage) & vbCrLf & strTexts(730 + intLanguage) & " "
+            HorizonCoordinates = HorizonCoordinates & strTexts(732 + intLanguage) & vbCrLf & strTexts(728 + intLanguage) & " "
             HorizonCoordinates = HorizonCoordinates & udtTemp.intDegreesHours & "°" & udtTemp.intMinutes & "'"
             ' At 1° and above, the seconds keep full precision. Below 1° they get one decimal
             ' less, and with lngPrecision 0 the seconds are left out entirely.

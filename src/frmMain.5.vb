@@ -346,6 +346,7 @@ errhandler:
         intLanguage = 0 'English for startup
 
         setLanguage()
+        Call MyRedraw()
 
         cmdT.Visible = False 'Auxiliary button for debugging
         cmdTable.Visible = False 'Auxiliary button for debugging 2

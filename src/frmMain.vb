@@ -122,7 +122,7 @@ Partial Friend Class frmMain
 	End Sub
 
 	''' <summary>
-	''' Scales every control from its bounds when the window was first shown to the client size,
+	''' Scales every control from its bounds when the window was loaded to the client size,
 	''' as the dialogs' MyRedraw do, mirrored in right-to-left mode.
 	''' </summary>
 	Private Sub MyRedraw()
@@ -131,7 +131,7 @@ Partial Friend Class frmMain
 		Dim location As System.Drawing.Point
 		Dim objsize As System.Drawing.Size
 
-		If Not Me.Visible Then Exit Sub
+		If Not Me.IsHandleCreated Then Exit Sub
 		If udtDesignBounds.Count = 0 Then
 			udtDesignSize = Me.ClientSize
 			For Each ctl As Control In Me.Controls
