@@ -218,7 +218,7 @@ Partial Friend Class clsMoon
 				frmLocation.EvaluateLoc(udtLocation)
 				' Following is for a specific comparison of results for publication
 				If udtCriterionOptions.intDarkness < 2 And (System.Math.Abs(udtLocation.dblLatitude) < 29 _
-					Or udtLocation.dblLatitude > 35) Then
+					Or System.Math.Abs(udtLocation.dblLatitude) > 35) Then
 					blnCriterionDatevalid = False
 				End If
 			End If
