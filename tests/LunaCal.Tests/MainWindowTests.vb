@@ -124,15 +124,23 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub ResizeRelaysTheControls()
-        Dim f As frmMain = StartedMainWindow()
-        Dim intWidth As Integer = f.cmdExit.Width
-        f.ClientSize = New Drawing.Size(f.ClientSize.Width * 2, f.ClientSize.Height * 2)
-        Application.DoEvents()
-        Assert.InRange(f.cmdExit.Width, intWidth * 2 - 2, intWidth * 2 + 2)
-        f.cboLanguage.SelectedIndex = 1
-        Assert.True(f.fraInput.Left > f.fraOutput.Left)
-        f.cboLanguage.SelectedIndex = 0
-        Assert.True(f.fraInput.Left < f.fraOutput.Left)
+        ' A window just started, so its first resize is scaled from the layout it loaded with.
+        Using f As New frmMain
+            f.Show()
+            Application.DoEvents()
+            Dim udtSize As Drawing.Size = f.ClientSize
+            Dim intWidth As Integer = f.cmdExit.Width
+            f.ClientSize = New Drawing.Size(udtSize.Width * 2, udtSize.Height * 2)
+            Application.DoEvents()
+            Assert.InRange(f.cmdExit.Width, intWidth * 2 - 2, intWidth * 2 + 2)
+            f.ClientSize = udtSize
+            Assert.Equal(intWidth, f.cmdExit.Width)
+            f.cboLanguage.SelectedIndex = 1
+            Assert.True(f.fraInput.Left > f.fraOutput.Left)
+            f.cboLanguage.SelectedIndex = 0
+            Assert.True(f.fraInput.Left < f.fraOutput.Left)
+        End Using
+        IO.File.Delete("Curloc.txt")
     End Sub
 
     <Fact>
