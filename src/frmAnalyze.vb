@@ -9,8 +9,8 @@ Friend Class frmAnalyze
         strMsgBox = strTexts(618 + intLanguage)
         MyMsgBox.ShowDialog()
         If MyMsgBox.DialogResult = System.Windows.Forms.DialogResult.OK Then
-            Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
             blnCancelled = True
+            Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
             blnCancel = True
             Me.Close()
         End If

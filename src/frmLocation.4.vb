@@ -242,6 +242,12 @@ Partial Friend Class frmLocation
                     (Main.udtLocation.dblTZ <> CDbl(txtTZ.Text) And optAhead.Checked = True) Or _
                     (-Main.udtLocation.dblTZ <> CDbl(txtTZ.Text) And optBehind.Checked = True) Or _
                     (Main.udtLocation.blnDSTAuto <> optAuto.Checked)
+                ' As in DMS mode, a new place makes the saved visibility results out of date.
+                If Main.blnChangedInput Then
+                    For intI = 0 To 6
+                        Main.udtVisibilitySave(intI).blnUpdated = False
+                    Next intI
+                End If
                 Main.udtLocation.dblLatitude = CDbl(txtLat.Text)
                 If optSouth.Checked = True Then Main.udtLocation.dblLatitude = -Main.udtLocation.dblLatitude
                 ' ToDMS works from the signed decimal value, so the south sign must be applied
@@ -280,7 +286,7 @@ Partial Friend Class frmLocation
                 Main.udtLocation.intNTZ = intNTZ
                 SetTZHistory(Main.dblDate, blnDenied, Main.udtLocation)
                 blnCancelled = True
-                Me.Close()
+                Me.DialogResult = System.Windows.Forms.DialogResult.OK
             End If
         End If
     End Sub
@@ -295,29 +301,29 @@ Partial Friend Class frmLocation
         If optDMS.Checked = True Then
             'In DMS mode.
             blnChanged = _
-                Main.udtLocation.udtLatitude.intDegreesHours <> CShort(txtLatDeg.Text) Or _
-                Main.udtLocation.udtLatitude.intMinutes <> CShort(txtLatMin.Text) Or _
-                Main.udtLocation.udtLatitude.dblSeconds <> CDbl(txtLatSec.Text) Or _
+                Main.udtLocation.udtLatitude.intDegreesHours <> Val(txtLatDeg.Text) Or _
+                Main.udtLocation.udtLatitude.intMinutes <> Val(txtLatMin.Text) Or _
+                Main.udtLocation.udtLatitude.dblSeconds <> Val(txtLatSec.Text) Or _
                 Main.udtLocation.udtLatitude.blnSign <> optNorth.Checked Or _
-                Main.udtLocation.udtLongitude.intDegreesHours <> CShort(txtLongDeg.Text) Or _
-                Main.udtLocation.udtLongitude.intMinutes <> CShort(txtLongMin.Text) Or _
-                Main.udtLocation.udtLongitude.dblSeconds <> CDbl(txtLongSec.Text) Or _
+                Main.udtLocation.udtLongitude.intDegreesHours <> Val(txtLongDeg.Text) Or _
+                Main.udtLocation.udtLongitude.intMinutes <> Val(txtLongMin.Text) Or _
+                Main.udtLocation.udtLongitude.dblSeconds <> Val(txtLongSec.Text) Or _
                 Main.udtLocation.udtLongitude.blnSign <> optEast.Checked Or _
-                Main.udtLocation.intTZH <> CShort(txtTZH.Text) Or _
-                Main.udtLocation.intTZM <> CShort(txtTZM.Text) Or _
+                Main.udtLocation.intTZH <> Val(txtTZH.Text) Or _
+                Main.udtLocation.intTZM <> Val(txtTZM.Text) Or _
                 Main.udtLocation.blnAhead <> optAhead.Checked
         Else
             'In Decimal Degrees mode.
             blnChanged = _
-                Main.udtLocation.dblLatitude <> CDbl(txtLat.Text) Or _
-                Main.udtLocation.dblLongitude <> CDbl(txtLong.Text) Or _
-                Main.udtLocation.dblTZ <> CDbl(txtTZ.Text)
+                Main.udtLocation.dblLatitude <> Val(txtLat.Text) Or _
+                Main.udtLocation.dblLongitude <> Val(txtLong.Text) Or _
+                Main.udtLocation.dblTZ <> Val(txtTZ.Text)
         End If
 
         ' These comparisons are shared by both modes. The name comparisons index the location
         ' table by the three combo selections, so each combo needs a valid selection.
         blnChanged = blnChanged Or _
-                Main.udtLocation.dblHeight <> CDbl(txtHeight.Text) Or _
+                Main.udtLocation.dblHeight <> Val(txtHeight.Text) Or _
                 Main.udtLocation.blnDSTAuto <> optAuto.Checked Or _
                 Main.udtLocation.blnDMSMode <> optDMS.Checked Or _
                 Main.udtLocation.blnDST <> optDST.Checked Or _

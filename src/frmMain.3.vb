@@ -381,8 +381,8 @@ FixedToTimeError:
 			frmDate.RightToLeft = System.Windows.Forms.RightToLeft.No
 		End If
 		frmDate.ShowDialog()
+		lblOutput3.Enabled = True
 		If frmDate.DialogResult = System.Windows.Forms.DialogResult.OK Then
-			lblOutput3.Enabled = True
 			Evaluate(False)
 		End If
 	End Sub
@@ -422,9 +422,9 @@ FixedToTimeError:
 			frmCriterion.RightToLeft = System.Windows.Forms.RightToLeft.No
 		End If
 		frmCriterion.ShowDialog()
+		lblOutput3.Enabled = True
 		If frmCriterion.DialogResult = System.Windows.Forms.DialogResult.OK Then
 			WriteCriterion()
-			lblOutput3.Enabled = True
 			Evaluate(False)
 		End If
 	End Sub

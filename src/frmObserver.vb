@@ -107,13 +107,13 @@ ErrorHandler:
             Main.strMsgBox = Main.strTexts(18 + Main.intLanguage)
             MyMsgBox.ShowDialog()
             If MyMsgBox.DialogResult = System.Windows.Forms.DialogResult.OK Then
-                Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
                 blnCancelled = True
+                Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
                 Me.Close()
             End If
         Else
-            Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
             blnCancelled = True
+            Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
             Me.Close()
         End If
 
@@ -122,6 +122,7 @@ ErrorHandler:
     Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
         Dim blnCancel As Boolean
         Dim err_descr As String
+        Dim intI As Short
 
         err_descr = ""
         If Not IsNumeric(txtLevel.Text) Then
@@ -140,6 +141,10 @@ ErrorHandler:
         Else
             If (optOverall.Checked <> Main.udtObserver.blnOverall) Or (txtLevel.Text <> CStr(Main.udtObserver.dblLevel)) Then
                 Me.DialogResult = System.Windows.Forms.DialogResult.OK
+                ' The saved visibility results depend on the observer, so they are computed anew.
+                For intI = 0 To 6
+                    Main.udtVisibilitySave(intI).blnUpdated = False
+                Next intI
             Else
                 Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
             End If

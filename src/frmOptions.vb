@@ -21,13 +21,13 @@ Friend Class frmOptions
 			strMsgBox = strTexts(18 + intLanguage)
             MyMsgBox.ShowDialog()
 			If MyMsgBox.DialogResult = System.Windows.Forms.DialogResult.OK Then
-				Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
 				blnCancelled = True
+				Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
 				Me.Close()
 			End If
 		Else
-			Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
 			blnCancelled = True
+			Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
 			Me.Close()
 		End If
 	End Sub

@@ -248,18 +248,18 @@ EvaluateError:
 			strMsgBox = strTexts(18 + intLanguage) '"Exit without accepting changes?"
 			MyMsgBox.ShowDialog()
 			If MyMsgBox.DialogResult = System.Windows.Forms.DialogResult.OK Then
-				Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
-				' Set before Close so frmTime_FormClosed does not run the OK handler and accept
+				' Set before DialogResult and Close so frmTime_FormClosed does not run the OK handler and accept
 				' the edited values.
 				blnCancelled = True
+				Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
 				' Cancel never reports a change, even when controls were edited.
 				blnChangedInput = False
 				Me.Close()
 			End If
 		Else
 			'Just cancel with no query
-			Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
 			blnCancelled = True
+			Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
 			blnChangedInput = False
 			Me.Close()
 		End If

@@ -385,17 +385,17 @@ ErrorHandler:
             strMsgBox = strTexts(18 + intLanguage)
             MyMsgBox.ShowDialog()
             If MyMsgBox.DialogResult = Windows.Forms.DialogResult.OK Then
-                Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
                 ' Marks the close as intentional so frmWeather_FormClosed does not run the OK
                 ' validation.
                 blnCancelled = True
+                Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
                 ' Cancelled input is discarded, so no changes are reported as pending.
                 blnChangedInput = False
                 Me.Close()
             End If
         Else
-            Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
             blnCancelled = True
+            Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
             blnChangedInput = False
             Me.Close()
             Exit Sub
@@ -430,7 +430,7 @@ ErrorHandler:
                 blnError = True
             Else
                 If CDbl(txtTM.Text) < -90.0# Or CDbl(txtTM.Text) > 70.0# Then
-                    strMsg = strTexts(552 + intLanguage)
+                    strMsg = strMsg & vbCrLf & strTexts(552 + intLanguage)
                     blnError = True
                 End If
             End If
@@ -442,7 +442,7 @@ ErrorHandler:
                 blnError = True
             Else
                 If CDbl(txtPM.Text) < 0.0# Or CDbl(txtPM.Text) > 1150.0# Then
-                    strMsg = strTexts(556 + intLanguage)
+                    strMsg = strMsg & vbCrLf & strTexts(556 + intLanguage)
                     blnError = True
                 End If
             End If
@@ -454,7 +454,7 @@ ErrorHandler:
                 blnError = True
             Else
                 If CDbl(txtHM.Text) < 0.0# Or CDbl(txtHM.Text) > 100.0# Then
-                    strMsg = strTexts(560 + intLanguage)
+                    strMsg = strMsg & vbCrLf & strTexts(560 + intLanguage)
                     blnError = True
                 End If
             End If
@@ -467,7 +467,7 @@ ErrorHandler:
                 blnError = True
             Else
                 If CDbl(txtTM.Text) < -90.0# Or CDbl(txtTM.Text) > 70.0# Then
-                    strMsg = strTexts(552 + intLanguage)
+                    strMsg = strMsg & vbCrLf & strTexts(552 + intLanguage)
                     blnError = True
                 End If
             End If
@@ -476,7 +476,7 @@ ErrorHandler:
                 blnError = True
             Else
                 If System.Math.Abs(CDbl(txtTD.Text)) > 232 Then
-                    strMsg = strTexts(564 + intLanguage)
+                    strMsg = strMsg & vbCrLf & strTexts(564 + intLanguage)
                     blnError = True
                 End If
             End If
@@ -485,7 +485,7 @@ ErrorHandler:
                 blnError = True
             Else
                 If System.Math.Abs(CDbl(txtTA.Text)) > 232 Then
-                    strMsg = strTexts(568 + intLanguage)
+                    strMsg = strMsg & vbCrLf & strTexts(568 + intLanguage)
                     blnError = True
                 End If
             End If
@@ -495,7 +495,7 @@ ErrorHandler:
                 ' 16 ± |7 + 18| / 2 gives 3.5 to 28.5, inside -90 to 70. The test is skipped when
                 ' blnError is set, so CDbl never sees non-numeric text.
                 If CDbl(txtTM.Text) + System.Math.Abs(CDbl(txtTD.Text) + CDbl(txtTA.Text)) / 2 > 70 Or CDbl(txtTM.Text) - System.Math.Abs(CDbl(txtTD.Text) + CDbl(txtTA.Text)) / 2 < -90 Then
-                    strMsg = strTexts(570 + intLanguage)
+                    strMsg = strMsg & vbCrLf & strTexts(570 + intLanguage)
                     blnError = True
                 End If
             End If
@@ -508,7 +508,7 @@ ErrorHandler:
                 blnError = True
             Else
                 If CDbl(txtPM.Text) < 0.0# Or CDbl(txtPM.Text) > 1150.0# Then
-                    strMsg = strTexts(556 + intLanguage)
+                    strMsg = strMsg & vbCrLf & strTexts(556 + intLanguage)
                     blnError = True
                 End If
             End If
@@ -517,7 +517,7 @@ ErrorHandler:
                 blnError = True
             Else
                 If System.Math.Abs(CDbl(txtPD.Text)) > 1150 Then
-                    strMsg = strTexts(574 + intLanguage)
+                    strMsg = strMsg & vbCrLf & strTexts(574 + intLanguage)
                     blnError = True
                 End If
             End If
@@ -526,13 +526,13 @@ ErrorHandler:
                 blnError = True
             Else
                 If System.Math.Abs(CDbl(txtPA.Text)) > 1150 Then
-                    strMsg = strTexts(578 + intLanguage)
+                    strMsg = strMsg & vbCrLf & strTexts(578 + intLanguage)
                     blnError = True
                 End If
             End If
             If Not blnError Then
                 If CDbl(txtPM.Text) + System.Math.Abs(CDbl(txtPD.Text) + CDbl(txtPA.Text)) / 2 > 1150 Or CDbl(txtPM.Text) - System.Math.Abs(CDbl(txtPD.Text) + CDbl(txtPA.Text)) / 2 < 0 Then
-                    strMsg = strTexts(580 + intLanguage)
+                    strMsg = strMsg & vbCrLf & strTexts(580 + intLanguage)
                     blnError = True
                 End If
             End If
@@ -545,7 +545,7 @@ ErrorHandler:
                 blnError = True
             Else
                 If CDbl(txtHM.Text) < 0.0# Or CDbl(txtHM.Text) > 100.0# Then
-                    strMsg = strTexts(560 + intLanguage)
+                    strMsg = strMsg & vbCrLf & strTexts(560 + intLanguage)
                     blnError = True
                 End If
             End If
@@ -554,7 +554,7 @@ ErrorHandler:
                 blnError = True
             Else
                 If System.Math.Abs(CDbl(txtHD.Text)) > 100 Then
-                    strMsg = strTexts(584 + intLanguage)
+                    strMsg = strMsg & vbCrLf & strTexts(584 + intLanguage)
                     blnError = True
                 End If
             End If
@@ -563,13 +563,13 @@ ErrorHandler:
                 blnError = True
             Else
                 If System.Math.Abs(CDbl(txtHA.Text)) > 100 Then
-                    strMsg = strTexts(588 + intLanguage)
+                    strMsg = strMsg & vbCrLf & strTexts(588 + intLanguage)
                     blnError = True
                 End If
             End If
             If Not blnError Then
                 If CDbl(txtHM.Text) + System.Math.Abs(CDbl(txtHD.Text) + CDbl(txtHA.Text)) / 2 > 100 Or CDbl(txtHM.Text) - System.Math.Abs(CDbl(txtHD.Text) + CDbl(txtHA.Text)) / 2 < 0 Then
-                    strMsg = strTexts(590 + intLanguage)
+                    strMsg = strMsg & vbCrLf & strTexts(590 + intLanguage)
                     blnError = True
                 End If
             End If

@@ -232,4 +232,105 @@ Public Class DialogTests
         Assert.Equal(intHour, Main.udtTime.udtDms.intDegreesHours)
     End Sub
 
+    ' Opens a dialog modally through its button in the main window, as the user does, and lets act
+    ' work it once, outside the timer's tick so that its own message boxes are answered too. A
+    ' dialog still open after act is cancelled, so that a failing test ends.
+    Private Shared Sub Modal(ByVal cmd As Button, ByVal act As Action(Of Form))
+        Dim intState As Integer
+        Answering(AddressOf cmd.PerformClick, drive:=
+            Sub(box)
+                If intState = 0 Then
+                    intState = 1
+                    box.BeginInvoke(New MethodInvoker(Sub()
+                                                          act(box)
+                                                          intState = 2
+                                                      End Sub))
+                ElseIf intState = 2 Then
+                    box.DialogResult = DialogResult.Cancel
+                End If
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CancelInTheModalDialogsKeepsTheOldValues()
+        Dim window As frmMain = MainWindowTests.StartedMainWindow()
+        Dim intHour As Short = Main.udtTime.udtDms.intDegreesHours
+        Dim enmBasis As Main.WeatherBasis = Main.udtWeather.udtBasis
+        Dim lngMode As Integer = Main.lngMoonCalcMode
+        Modal(window.cmdChangeTime, Sub(box)
+                                        DirectCast(box, frmTime).txtHours.Text = CStr((intHour + 1) Mod 24)
+                                        DirectCast(box, frmTime).cmdCancel.PerformClick()
+                                    End Sub)
+        Modal(window.cmdChangeWeather, Sub(box)
+                                           DirectCast(box, frmWeather).cboBasis.SelectedIndex = (enmBasis + 1) Mod 4
+                                           DirectCast(box, frmWeather).cmdCancel.PerformClick()
+                                       End Sub)
+        Modal(window.cmdObserver, Sub(box)
+                                      DirectCast(box, frmObserver).optPersonal.Checked = Main.udtObserver.blnOverall
+                                      DirectCast(box, frmObserver).cmdCancel.PerformClick()
+                                  End Sub)
+        Modal(window.cmdOptions, Sub(box)
+                                     DirectCast(box, frmOptions).optG0.Checked = lngMode = 3
+                                     DirectCast(box, frmOptions).OptG1.Checked = lngMode = 0
+                                     DirectCast(box, frmOptions).cmdCancel.PerformClick()
+                                 End Sub)
+        Assert.Equal(intHour, Main.udtTime.udtDms.intDegreesHours)
+        Assert.Equal(enmBasis, Main.udtWeather.udtBasis)
+        Assert.Equal(udtObserver.blnOverall, Main.udtObserver.blnOverall)
+        Assert.Equal(lngMode, Main.lngMoonCalcMode)
+    End Sub
+
+    <Fact>
+    Public Sub LocationInDecimalDegreesMovesTheMainWindow()
+        Dim window As frmMain = MainWindowTests.StartedMainWindow()
+        ' A new dialog, as at the first Change of a started program: the tests above show this one
+        ' without its modal loop.
+        LunaCal.My.MyProject.Forms.frmLocation = Nothing
+        Try
+            Modal(window.cmdChangeLocation, Sub(box)
+                                                Dim f As frmLocation = DirectCast(box, frmLocation)
+                                                f.optDeg.Checked = True
+                                                f.txtLat.Text = "30.0444"
+                                                f.txtLong.Text = "31.2357"
+                                                f.cmdOK.PerformClick()
+                                            End Sub)
+            Assert.Equal(30.0444, Main.udtLocation.dblLatitude)
+            Assert.Contains("30.0444", window.lblLocation.Text)
+        Finally
+            IO.File.Delete("Curloc.txt")
+            window.GetLastLocation(Main.udtDate.dblDayNumber)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EmptyLatitudeGetsTheDialogsOwnMessage()
+        Dim f As frmLocation = Opened(Function() LunaCal.My.MyProject.Forms.frmLocation)
+        f.txtLatDeg.Text = ""
+        Assert.Contains(Main.strTexts(316), Answering(AddressOf f.cmdOK.PerformClick).Single())
+        f.Hide()
+    End Sub
+
+    <Fact>
+    Public Sub ObserverLevelChangesTheProbabilityAtOnce()
+        Dim window As frmMain = MainWindowTests.StartedMainWindow()
+        window.optBody.Checked = True
+        MainWindowTests.SetMoment(window, 2024, 7, 15, 12, Main.TimeType.localt)
+        For i As Integer = 0 To 66
+            Main.udtVisibilitySave(i).blnUpdated = False
+        Next
+        MainWindowTests.Choose(window, window.cboOption.Items.IndexOf("Mercury"), 7)
+        Dim strOverall As String = window.lblOutput3.Text
+        Modal(window.cmdObserver, Sub(box)
+                                      DirectCast(box, frmObserver).optPersonal.Checked = True
+                                      DirectCast(box, frmObserver).txtLevel.Text = "1"
+                                      DirectCast(box, frmObserver).cmdOK.PerformClick()
+                                  End Sub)
+        Assert.NotEqual(strOverall, window.lblOutput3.Text)
+        Modal(window.cmdObserver, Sub(box)
+                                      DirectCast(box, frmObserver).optOverall.Checked = True
+                                      DirectCast(box, frmObserver).cmdOK.PerformClick()
+                                  End Sub)
+        Assert.Equal(strOverall, window.lblOutput3.Text)
+    End Sub
+
 End Class

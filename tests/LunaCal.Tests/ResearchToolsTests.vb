@@ -123,6 +123,8 @@ Public Class ResearchToolsTests
         Using a As New Answerer(Sub(dlg) Click(dlg.cmdCancel))
             Click(MainWindowTests.StartedMainWindow().cmdT)
         End Using
+        ' The last question was "Exit without analyzing?", not "Start the analysis?".
+        Assert.Equal(Main.strTexts(618), Main.strMsgBox)
         Assert.False(IO.File.Exists("Output.txt"))
     End Sub
 
