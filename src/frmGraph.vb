@@ -1381,7 +1381,7 @@ Friend Class frmGraph
 		'intPrimary = number of the primary body, on whose path the other bodies fall
 		'intStep = step in minutes at which data will be recorded
 		Dim blnExtended, blnNoRise, blnEveningFirstQSave, blnEvening1, blnInvisible, blnRefrTopo, blnData As Boolean
-		Dim dblAge, dblT5, dblArc, dblT4Temp, dblElongation, dblAlt As Double
+		Dim dblAge, dblT5, dblT4Temp, dblElongation, dblAlt As Double
 		Dim PS, BodyPos, SunPos As HBody
 		Dim WS As WeatherNow
 		Dim Time As New clsHBody
@@ -1679,13 +1679,13 @@ Friend Class frmGraph
 										If Not blnData Then Exit Sub
 										Time.TrueHBody("Sun", dblKnotTime, SunPos, blnData)
 										If Not blnData Then Exit Sub
-										dblKnotAl(intIdx) = 100 * Norm((-5.2058 + 3.3852 * dblArc - SunPos.AltTopo) / 1.543, blnData) * Norm(BodyPos.AltTopo - 2.8 * Math.Exp(-0.4 * dblArc) - 1.5, blnData)
+										dblKnotAl(intIdx) = 100 * Norm((-5.2058 + 3.3852 * dblAlt - SunPos.AltTopo) / 1.543, blnData) * Norm(BodyPos.AltTopo - 2.8 * Math.Exp(-4 * dblAlt) - 1.5, blnData)
 									Else
 										Time.TrueHBody(strHBody, dblKnotTime, BodyPos, blnData)
 										If Not blnData Then Exit Sub
 										Time.TrueHBody("Sun", dblKnotTime, SunPos, blnData)
 										If Not blnData Then Exit Sub
-										dblKnotAl(intIdx) = 100 * Norm((-5.2003 + 0.3302 * dblArc - SunPos.AltTopo) / 1.543, blnData) * Norm(BodyPos.AltTopo - 2.8 * Math.Exp(-4 * dblArc) - 1.5, blnData)
+										dblKnotAl(intIdx) = 100 * Norm((-5.2003 + 0.3302 * dblAlt - SunPos.AltTopo) / 1.543, blnData) * Norm(BodyPos.AltTopo - 2.8 * Math.Exp(-0.4 * dblAlt) - 1.5, blnData)
 									End If
 								End If
 

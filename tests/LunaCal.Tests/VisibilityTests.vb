@@ -193,4 +193,22 @@ Public Class VisibilityTests
         Assert.Equal(1, lstBySky.First().Value, 3)
     End Sub
 
+    <Fact>
+    Public Sub ProbabilityCurveByCriterionLastsAsLongAsTheReportedWindow()
+        ' Option 8 by criterion for the crescent of 11 March 2024: the curve frmGraph.CalcCurve
+        ' draws comes from Visibility's q, so it falls to 0 only near the window's last time (19:06).
+        Prepared("Moon", 2024, 3, 11)
+        Main.lngGraphType = 3
+        Dim blnValid As Boolean
+        Dim tArray As Type = GetType(frmGraph).GetNestedType("MyArray", Reflection.BindingFlags.NonPublic)
+        Dim udtObj As Array = Array.CreateInstance(tArray, 67)
+        GetType(frmGraph).GetMethod("CalcCurve", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(LunaCal.My.MyProject.Forms.frmGraph,
+            {"Moon", LunaCal.My.MyProject.Forms.frmDate.ToLngDate(Main.dblDate + Main.dblTime, blnValid), udtObj, CShort(1), False, CShort(0)})
+        Dim udtMoon As Object = udtObj.GetValue(1)
+        Dim dblT() As Double = tArray.GetField("dblT").GetValue(udtMoon)
+        Dim dblTime() As Double = tArray.GetField("MAZ").GetValue(udtMoon)
+        Dim intLast As Integer = Array.FindLastIndex(CType(tArray.GetField("MAL").GetValue(udtMoon), Double()), Function(p) p > 0.1)
+        Assert.InRange((dblTime(intLast) - dblT(3)) * 1440, -4, 4)
+    End Sub
+
 End Class
