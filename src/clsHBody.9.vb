@@ -253,9 +253,9 @@ Partial Friend Class clsHBody
                         ElseIf Not blnEvening And dblT(2) < dblLunarAlt Then
                             dblT(2) = dblLunarAlt
                         End If
-                        ' For morning sightings, slots 0 and 3 and slots 1 and 2 are swapped,
-                        ' using dblT(4) as scratch. dblT(4) is overwritten at the end.
-                        If Not blnEvening Then
+                        ' For morning sightings with q above 1, slots 0 and 3 and slots 1 and 2 are swapped
+                        ' into time order (q of 1 or less is already ascending), using dblT(4) as scratch.
+                        If Not blnEvening And dblQ > 1 Then
                             dblT(4) = dblT(0)
                             dblT(0) = dblT(3)
                             dblT(3) = dblT(4)

@@ -211,4 +211,17 @@ Public Class VisibilityTests
         Assert.InRange((dblTime(intLast) - dblT(3)) * 1440, -4, 4)
     End Sub
 
+    <Fact>
+    Public Sub MorningReportByCriterionListsItsTimesInOrder()
+        ' The old Moon on 9 March 2024 by criterion (q below 1): its times, in time order, lie
+        ' between moonrise (05:26) and sunrise (05:56).
+        Prepared("Moon", 2024, 3, 9)
+        Dim strReport As String = New clsMoon().FirstVisible("Moon", Main.dblDate + Main.dblTime, False, False, False, 0, True)
+        Dim lstTimes As List(Of String) = Text.RegularExpressions.Regex.Matches(strReport.Split("."c)(0), "\d\d:\d\d").Cast(Of Text.RegularExpressions.Match)().Select(Function(m) m.Value).ToList()
+        Assert.StartsWith("The old Moon can be seen on Saturday 9th March 2024", strReport)
+        Assert.Equal(lstTimes.OrderBy(Function(t) t), lstTimes)
+        Assert.InRange(lstTimes.First(), "05:26", "05:56")
+        Assert.InRange(lstTimes.Last(), "05:26", "05:56")
+    End Sub
+
 End Class
