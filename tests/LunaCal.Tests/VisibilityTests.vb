@@ -224,4 +224,17 @@ Public Class VisibilityTests
         Assert.InRange(lstTimes.Last(), "05:26", "05:56")
     End Sub
 
+    <Fact>
+    Public Sub TwoWindowReportSaysTheBodyIsEasyBetweenItsHardStretches()
+        ' Sirius on 11 March 2024 is hard to see in the twilight and low before it sets; through the
+        ' dark evening between (dblT(1) to dblT(2)) the report calls it easy to see.
+        Prepared("Sirius", 2024, 3, 11)
+        Dim strReport As String = Report("Sirius")
+        Dim dblT(5) As Double
+        Dim blnEvening, blnNeverSets As Boolean
+        Window("Sirius", dblT, blnEvening, blnNeverSets)
+        Assert.True(dblT(2) - dblT(1) > 0.25)
+        Assert.Contains(" from " & HhMm(dblT(0)) & " to " & HhMm(dblT(1)) & " with difficulty, then easily until it is hard to see again from " & HhMm(dblT(2)) & " to ", strReport)
+    End Sub
+
 End Class
