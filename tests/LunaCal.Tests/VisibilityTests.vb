@@ -193,4 +193,48 @@ Public Class VisibilityTests
         Assert.Equal(1, lstBySky.First().Value, 3)
     End Sub
 
+    <Fact>
+    Public Sub ProbabilityCurveByCriterionLastsAsLongAsTheReportedWindow()
+        ' Option 8 by criterion for the crescent of 11 March 2024: the curve frmGraph.CalcCurve
+        ' draws comes from Visibility's q, so it falls to 0 only near the window's last time (19:06).
+        Prepared("Moon", 2024, 3, 11)
+        Main.lngGraphType = 3
+        Dim blnValid As Boolean
+        Dim tArray As Type = GetType(frmGraph).GetNestedType("MyArray", Reflection.BindingFlags.NonPublic)
+        Dim udtObj As Array = Array.CreateInstance(tArray, 67)
+        GetType(frmGraph).GetMethod("CalcCurve", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(LunaCal.My.MyProject.Forms.frmGraph,
+            {"Moon", LunaCal.My.MyProject.Forms.frmDate.ToLngDate(Main.dblDate + Main.dblTime, blnValid), udtObj, CShort(1), False, CShort(0)})
+        Dim udtMoon As Object = udtObj.GetValue(1)
+        Dim dblT() As Double = tArray.GetField("dblT").GetValue(udtMoon)
+        Dim dblTime() As Double = tArray.GetField("MAZ").GetValue(udtMoon)
+        Dim intLast As Integer = Array.FindLastIndex(CType(tArray.GetField("MAL").GetValue(udtMoon), Double()), Function(p) p > 0.1)
+        Assert.InRange((dblTime(intLast) - dblT(3)) * 1440, -4, 4)
+    End Sub
+
+    <Fact>
+    Public Sub MorningReportByCriterionListsItsTimesInOrder()
+        ' The old Moon on 9 March 2024 by criterion (q below 1): its times, in time order, lie
+        ' between moonrise (05:26) and sunrise (05:56).
+        Prepared("Moon", 2024, 3, 9)
+        Dim strReport As String = New clsMoon().FirstVisible("Moon", Main.dblDate + Main.dblTime, False, False, False, 0, True)
+        Dim lstTimes As List(Of String) = Text.RegularExpressions.Regex.Matches(strReport.Split("."c)(0), "\d\d:\d\d").Cast(Of Text.RegularExpressions.Match)().Select(Function(m) m.Value).ToList()
+        Assert.StartsWith("The old Moon can be seen on Saturday 9th March 2024", strReport)
+        Assert.Equal(lstTimes.OrderBy(Function(t) t), lstTimes)
+        Assert.InRange(lstTimes.First(), "05:26", "05:56")
+        Assert.InRange(lstTimes.Last(), "05:26", "05:56")
+    End Sub
+
+    <Fact>
+    Public Sub TwoWindowReportSaysTheBodyIsEasyBetweenItsHardStretches()
+        ' Sirius on 11 March 2024 is hard to see in the twilight and low before it sets; through the
+        ' dark evening between (dblT(1) to dblT(2)) the report calls it easy to see.
+        Prepared("Sirius", 2024, 3, 11)
+        Dim strReport As String = Report("Sirius")
+        Dim dblT(5) As Double
+        Dim blnEvening, blnNeverSets As Boolean
+        Window("Sirius", dblT, blnEvening, blnNeverSets)
+        Assert.True(dblT(2) - dblT(1) > 0.25)
+        Assert.Contains(" from " & HhMm(dblT(0)) & " to " & HhMm(dblT(1)) & " with difficulty, then easily until it is hard to see again from " & HhMm(dblT(2)) & " to ", strReport)
+    End Sub
+
 End Class
