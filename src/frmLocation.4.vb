@@ -294,7 +294,8 @@ Partial Friend Class frmLocation
     ''' <summary>
     ''' Returns True when any form field differs from the stored location. DMS mode compares the
     ''' separate parts and the time zone in hours and minutes; decimal mode compares the decimal
-    ''' values. The shared fields below are compared in both modes.
+    ''' values. The shared fields below are compared in both modes. The boxes are read with Val, so
+    ''' an empty box counts as a change and reaches cmdOK_Click's checks.
     ''' </summary>
     Private Function blnChanged() As Boolean
 
