@@ -25,7 +25,7 @@ Friend Class clsGregorian
 			If .enmDateType <> DateType.gregorian Then Err.Raise(vbObjectError + 1, "cGregorian.gregorian_fixed", "Invalid enmDateType: " & .enmDateType)
 			If System.Math.Abs(.intYear) > 30000 Then Err.Raise(vbObjectError + 1, "cGregorian.gregorian_fixed", "Invalid intYear: " & .intYear)
 			If .intMonth < 1 Or .intMonth > 12 Then Err.Raise(vbObjectError + 1, "cGregorian.gregorian_fixed", "Invalid intMonth: " & .intMonth)
-			If .intDateOfMonth < 1 Or .intDateOfMonth > DaysInGregorianMonth(.intMonth, .intYear, blnValid) Then Err.Raise(vbObjectError + 1, "cGregorian.gregorian_fixed", "Invalid intDateOfMonth: " & .intDateOfMonth)
+			If .intDateOfMonth < 1 Or .intDateOfMonth > DaysInGregorianMonth(.intMonth, CShort(If(.blnCE, .intYear, 1 - .intYear)), blnValid) Then Err.Raise(vbObjectError + 1, "cGregorian.gregorian_fixed", "Invalid intDateOfMonth: " & .intDateOfMonth)
 			
 			If Not blnValid Then Exit Function
 			

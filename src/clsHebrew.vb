@@ -596,10 +596,10 @@ errorHandler:
         If Not blnValid Then Exit Sub
 
         'Look forward
-        While dblTime > dblStart - lngDate + 1
+        While dblTime > dblStart - lngDate
             dblTime = dblTime - 1
             If blnSecondTime Then intTimeShift = CShort(intTimeShift - 1)
-            oBody.RiseSet("Sun", lngDate - 1 - intTimeShift, True, dblStart, True, blnRising, blnSun, blnValid, 0, False, 0)
+            oBody.RiseSet("Sun", lngDate - intTimeShift, True, dblStart, True, blnRising, blnSun, blnValid, 0, False, 0)
             If Not blnValid Then Exit Sub
         End While
 

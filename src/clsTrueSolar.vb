@@ -39,9 +39,10 @@ Friend Class clsTrueSolar
         'udtTimeOut will eventually hold truesolar.
         udtTimeOut.enmTimeType = TimeType.truesolar
 
-        ' The loop runs until two successive values of dblFix agree within 1/72000 hour (0.05
-        ' s). The starting values 1 and 0 force at least one pass.
-        Do While Math.Abs(dblFix - dblLastFix) > 0.000013888888888888889
+        ' The loop runs until two successive values of dblFix agree within 1/7200 hour (0.5 s);
+        ' the times are kept to tenths of a second, so the last corrections can swing by 0.1 s
+        ' each way. The starting values 1 and 0 force at least one pass.
+        Do While Math.Abs(dblFix - dblLastFix) > 0.00013888888888888889
             'The following formula works for local time < utc, which is not always true.
             dblLocalTime = (frmTime.FromAMPM(time2, blnValid) - udtLocation.dblLongitude / 15) / 24
             ' Only the fraction of a day is kept. For example, time2 at 12:00 with longitude
@@ -63,7 +64,7 @@ Friend Class clsTrueSolar
             If dblFix >= 12 Then dblFix = dblFix - 24 Else If dblFix < -12 Then dblFix = dblFix + 24
 
             'Give udtTimeOut a temporary value equal to meansolar+dblfix)
-            Call dms.ToDMS(frmTime.FromAMPM(time2, blnValid) + dblFix, udtTimeOut.udtDms, True)
+            Call dms.ToDMS(dblMod(frmTime.FromAMPM(time2, blnValid) + dblFix, 24), udtTimeOut.udtDms, True)
             If Not blnValid Then Exit Function
 
             'Give udtTimeOut its new value
@@ -71,6 +72,7 @@ Friend Class clsTrueSolar
             ' udtTimeOut must have blnSecondTime set before ToAMPM rebuilds it.
             Call frmTime.ToAMPM(udtTimeOut, blnValid)
             If Not blnValid Then Exit Function
+            time2 = udtTimeOut
 
         Loop
 

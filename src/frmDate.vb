@@ -220,7 +220,7 @@ ErrHandler:
             ' only sees a numeric year within plus or minus 32766.
             If Not blnError Then
                 If cboType.SelectedIndex = DateType.gregorian Then
-                    If CDbl(txtDate.Text) = 29 And cboMonth.SelectedIndex = 1 And Not obj_Greg.GregorianLeapYear(CShort(txtYear.Text)) Then
+                    If CDbl(txtDate.Text) = 29 And cboMonth.SelectedIndex = 1 And Not obj_Greg.GregorianLeapYear(CShort(If(optCE.Checked, CDbl(txtYear.Text), 1 - CDbl(txtYear.Text)))) Then
                         strMsg = strMsg & vbNewLine & strTexts(148 + intLanguage)
                         blnError = True
                     End If

@@ -211,7 +211,7 @@ ErrHandler:
 			Call StartEndOfDay(Int(dblFixed - intShift + intDayShift - dblStart), enmDateType, enmTimeType, dblZeroTime, dblZeroDate, blnValid, intDayShift)
 			' longitude / 360 turns degrees into a fraction of a day, so 90 degrees adds 0.25.
 			' Only date types at or above TrueSolarDayEve can be flagged as an eve.
-			If dblFixed < Int(dblZeroTime + (udtLocation.dblLongitude / 360)) + 1 And udtDateIn.enmDateType >= Main.DateType.Hebrew Then
+			If dblFixed + (udtLocation.dblLongitude / 360) < Int(dblZeroTime + (udtLocation.dblLongitude / 360)) + 1 And udtDateIn.enmDateType >= Main.DateType.Hebrew Then
 				udtDateIn.blneve = True
 			Else
 				udtDateIn.blneve = False

@@ -370,8 +370,9 @@ EvaluateError:
 	
     ''' <summary>
     ''' Formats udtTimeIn as hours, minutes, optional seconds, then optional a.m./p.m., second-time
-    ''' and type labels, for example "7:05:09 p.m.". intPrec -1 rounds to whole minutes, 0 prints
-    ''' whole seconds, 1 prints one decimal, and 2 or more print two. Values below -1 print no
+    ''' and type labels, for example "7:05:09 p.m.". intPrec -1 drops the seconds (CorrectTime has
+    ''' added 30 s, so whole minutes come out rounded), 0 prints whole seconds, 1 prints one
+    ''' decimal, and 2 or more print two. Values below -1 print no
     ''' seconds. udtTimeIn is only read. An out-of-range field shows a message, sets blnValid False
     ''' and returns Nothing, because all checks run before the result is assigned.
     ''' </summary>
@@ -428,20 +429,6 @@ EvaluateError:
         If intPrec = -1 Then
             'Handle minute precision
             udtDms.dblSeconds = 0
-            ' At minute precision, 30 seconds or more rounds up with a carry into the hour. For
-            ' example, 10:59:45 prints 11:00, and 23:59:30 prints 00:00 with no day change.
-            If udtTimeIn.udtDms.dblSeconds >= 30 Then
-                If udtDms.intMinutes < 59 Then
-                    udtDms.intMinutes = udtDms.intMinutes + 1
-                Else
-                    udtDms.intMinutes = 0
-                    If udtDms.intDegreesHours < 23 Then
-                        udtDms.intDegreesHours = udtDms.intDegreesHours + 1
-                    Else
-                        udtDms.intDegreesHours = 0
-                    End If
-                End If
-            End If
         Else
             'Handle extra precision cases
             Select Case intPrec
@@ -457,7 +444,7 @@ EvaluateError:
             End Select
             ' Format's rounding can reach 60. For example, 59.996 with two decimals or 59.96 with
             ' one gives text starting with "60", so the seconds become zero and a minute is
-            ' carried as above. Without a carry, the same format applied below gives the same
+            ' carried into the hour. Without a carry, the same format applied below gives the same
             ' rounded text.
             If Microsoft.VisualBasic.Left(strSeconds, 2) = "60" Then
                 udtDms.dblSeconds = 0

@@ -88,6 +88,21 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub DateDialogTakesGregorianLeapDaysInAstronomicalYears()
+        ' 1 BCE is year 0, a leap year; 4 BCE is year -3, a common year.
+        Dim f As frmDate = Opened(Function() LunaCal.My.MyProject.Forms.frmDate)
+        f.cboType.SelectedIndex = Main.DateType.gregorian
+        f.optBCE.Checked = True
+        f.cboMonth.SelectedIndex = 1
+        f.txtDate.Text = "29"
+        f.txtYear.Text = "4"
+        Assert.Contains(Main.strTexts(148), Answering(AddressOf f.cmdOK.PerformClick).Single())
+        f.txtYear.Text = "1"
+        Assert.Empty(Answering(AddressOf f.cmdOK.PerformClick))
+        Assert.Equal({29S, 2S, 1S}, {Main.udtDate.intDateOfMonth, Main.udtDate.intMonth, Main.udtDate.intYear})
+    End Sub
+
+    <Fact>
     Public Sub TimeDialogSetsTheTimeAndRefusesAnHourOutOfRange()
         Dim f As frmTime = Opened(Function() LunaCal.My.MyProject.Forms.frmTime)
         f.cboTimeType.SelectedIndex = Main.TimeType.utc

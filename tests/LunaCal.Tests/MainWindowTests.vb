@@ -197,4 +197,55 @@ Public Class MainWindowTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub HebrewDateAtEveningIsTheEveOfThatDay()
+        ' 10 Tevet 5785 runs from sunset on 9 January 2025 to sunset on 10 January.
+        Dim f As frmMain = StartedMainWindow()
+        f.optConvert.Checked = True
+        Choose(f, Main.DateType.Hebrew, Main.TimeType.localt)
+        SetMoment(f, 2025, 1, 10, 20, Main.TimeType.localt)
+        Main.udtDate.enmDateType = Main.DateType.Hebrew
+        Main.udtDate.intYear = 5785
+        Main.udtDate.intMonth = 10
+        Main.udtDate.intDateOfMonth = 10
+        f.Evaluate(True)
+        Assert.Equal(739260.75, Main.dblDate + Main.dblTime, 6)
+        Assert.StartsWith("Friday eve, 10th Tevet 5785", f.lblOutput3.Text)
+        f.optBody.Checked = True
+    End Sub
+
+    <Fact>
+    Public Sub TrueSolarNoonIsTheSunsTransit()
+        ' On 15 January 2025 the Sun crosses the meridian of Jerusalem at 11:48:31 local time.
+        Dim f As frmMain = StartedMainWindow()
+        f.optConvert.Checked = True
+        Choose(f, Main.DateType.gregorian, Main.TimeType.truesolar)
+        SetMoment(f, 2025, 1, 15, 12, Main.TimeType.truesolar)
+        Assert.InRange(Main.dblDate + Main.dblTime, 739266.408668, 739266.408714)
+        Assert.Contains("12:00:00 True solar", f.lblOutput3.Text)
+        f.optBody.Checked = True
+    End Sub
+
+    <Fact>
+    Public Sub EveEndsAtMidnight()
+        Dim f As frmMain = StartedMainWindow()
+        f.optConvert.Checked = True
+        Choose(f, Main.DateType.Hebrew, Main.TimeType.localt)
+        SetMoment(f, 2024, 2, 28, 20, Main.TimeType.localt)
+        Assert.StartsWith("Thursday eve, 20th Adar I", f.lblOutput3.Text)
+        SetMoment(f, 2024, 2, 29, 1, Main.TimeType.localt)
+        Assert.StartsWith("Thursday 20th Adar I", f.lblOutput3.Text)
+        f.optBody.Checked = True
+    End Sub
+
+    <Fact>
+    Public Sub RiseToTheMinuteIsRoundedOnce()
+        ' The Sun rises over the apparent horizon at 06:39:23 on 16 January 2025.
+        Dim f As frmMain = StartedMainWindow()
+        f.optBody.Checked = True
+        Choose(f, 0, 3)
+        SetMoment(f, 2025, 1, 16, 12, Main.TimeType.localt)
+        Assert.Equal(6 * 60 + 39, MinutesOn(f.lblOutput3.Text, "apparent horizon"))
+    End Sub
+
 End Class
