@@ -25,12 +25,13 @@ Partial Friend Class clsHBody
         ' case the function returns the empty string set just above.
         Call TrueHBody(strHBody, dblDate + dblTime, udtHBody, blnValid)
         If blnValid = False Then Exit Function
-        ' Display ecliptic coordinates
-        sDMS.ToDMS(udtHBody.EclLong, udtTemp, True)
+        ' Display ecliptic coordinates. Each angle is rounded to the printed seconds before ToDMS
+        ' splits it, so 59.6" carries into the minutes instead of printing as 60".
+        sDMS.ToDMS(Math.Round(udtHBody.EclLong * 3600, lngPrecision) / 3600, udtTemp, True)
         ' Label indices step by 2 from a fixed base, and intLanguage is added to pick the language
         ' within each pair.
         EclipticCoordinates = frmMain.UnTranslateHBody(strHBody) & strTexts(702 + intLanguage) & vbCrLf & strTexts(704 + intLanguage) & " " & udtTemp.intDegreesHours & "°" & udtTemp.intMinutes & "'" & VB6.Format(udtTemp.dblSeconds, strFormat(lngPrecision)) & """" & vbCrLf
-        sDMS.ToDMS(udtHBody.EclDecl, udtTemp, True)
+        sDMS.ToDMS(Math.Round(udtHBody.EclDecl * 3600, lngPrecision) / 3600, udtTemp, True)
         EclipticCoordinates = EclipticCoordinates & strTexts(706 + intLanguage) & " "
         ' ToDMS reports the sign separately in blnSign, so the minus is written here rather than
         ' through the degrees field.
@@ -44,10 +45,10 @@ Partial Friend Class clsHBody
         ' The topocentric values are added only while DistanceGeo is below 1e10; otherwise only
         ' the geocentric values are shown.
         If udtHBody.DistanceGeo < 10000000000.0# Then
-            sDMS.ToDMS(udtHBody.EclLongTopo, udtTemp, True)
+            sDMS.ToDMS(Math.Round(udtHBody.EclLongTopo * 3600, lngPrecision) / 3600, udtTemp, True)
             EclipticCoordinates = EclipticCoordinates & vbCrLf & frmMain.UnTranslateHBody(strHBody) & strTexts(710 + intLanguage) & vbCrLf & strTexts(704 + intLanguage) & " " & udtTemp.intDegreesHours & "°" & udtTemp.intMinutes & "'" & VB6.Format(udtTemp.dblSeconds, strFormat(lngPrecision)) & """" & vbCrLf
             If blnValid = False Then Exit Function
-            sDMS.ToDMS(udtHBody.EclDeclTopo, udtTemp, True)
+            sDMS.ToDMS(Math.Round(udtHBody.EclDeclTopo * 3600, lngPrecision) / 3600, udtTemp, True)
             EclipticCoordinates = EclipticCoordinates & strTexts(706 + intLanguage) & " "
             If udtTemp.blnSign = False Then EclipticCoordinates = EclipticCoordinates & "-"
             EclipticCoordinates = EclipticCoordinates & udtTemp.intDegreesHours & "°" & udtTemp.intMinutes & "'" & VB6.Format(udtTemp.dblSeconds, strFormat(lngPrecision)) & """"
@@ -105,9 +106,9 @@ PROC_ERR:
         ' Seconds of time get one more decimal than arcseconds, since one second of time spans 15
         ' arcseconds.
         EquatorialCoordinates = frmMain.UnTranslateHBody(strHBody) & strTexts(718 + intLanguage) & vbCrLf & strTexts(720 + intLanguage) & " " & udtTemp.intDegreesHours & strTexts(1126 + intLanguage) & udtTemp.intMinutes & strTexts(1128 + intLanguage) & VB6.Format(udtTemp.dblSeconds, strFormat(lngPrecision + 1)) & strTexts(1130 + intLanguage) & vbCrLf
-        sDMS.ToDMS(udtHBody.RAGeo, udtTemp, True)
+        sDMS.ToDMS(Math.Round(udtHBody.RAGeo * 3600, lngPrecision) / 3600, udtTemp, True)
         EquatorialCoordinates = EquatorialCoordinates & "              " & "= " & udtTemp.intDegreesHours & "°" & udtTemp.intMinutes & "'" & VB6.Format(udtTemp.dblSeconds, strFormat(lngPrecision)) & """" & vbCrLf
-        sDMS.ToDMS(udtHBody.DeclGeo, udtTemp, True)
+        sDMS.ToDMS(Math.Round(udtHBody.DeclGeo * 3600, lngPrecision) / 3600, udtTemp, True)
         EquatorialCoordinates = EquatorialCoordinates & strTexts(706 + intLanguage) & " "
         If udtTemp.blnSign = False Then EquatorialCoordinates = EquatorialCoordinates & "-"
         EquatorialCoordinates = EquatorialCoordinates & udtTemp.intDegreesHours & "°" & udtTemp.intMinutes & "'" & VB6.Format(udtTemp.dblSeconds, strFormat(lngPrecision)) & """" & vbCrLf
@@ -115,9 +116,9 @@ PROC_ERR:
         If udtHBody.DistanceGeo < 10000000000.0# Then
             sDMS.ToDMS(udtHBody.RATopo / 15, udtTemp, True)
             EquatorialCoordinates = EquatorialCoordinates & frmMain.UnTranslateHBody(strHBody) & strTexts(722 + intLanguage) & vbCrLf & strTexts(720 + intLanguage) & " " & udtTemp.intDegreesHours & strTexts(1126 + intLanguage) & udtTemp.intMinutes & strTexts(1128 + intLanguage) & VB6.Format(udtTemp.dblSeconds, strFormat(lngPrecision + 1)) & strTexts(1130 + intLanguage) & vbCrLf
-            sDMS.ToDMS(udtHBody.RATopo, udtTemp, True)
+            sDMS.ToDMS(Math.Round(udtHBody.RATopo * 3600, lngPrecision) / 3600, udtTemp, True)
             EquatorialCoordinates = EquatorialCoordinates & "              " & "= " & udtTemp.intDegreesHours & "°" & udtTemp.intMinutes & "'" & VB6.Format(udtTemp.dblSeconds, strFormat(lngPrecision)) & """" & vbCrLf
-            sDMS.ToDMS(udtHBody.DeclTopo, udtTemp, True)
+            sDMS.ToDMS(Math.Round(udtHBody.DeclTopo * 3600, lngPrecision) / 3600, udtTemp, True)
             EquatorialCoordinates = EquatorialCoordinates & strTexts(706 + intLanguage) & " "
             If udtTemp.blnSign = False Then EquatorialCoordinates = EquatorialCoordinates & "-"
             EquatorialCoordinates = EquatorialCoordinates & udtTemp.intDegreesHours & "°" & udtTemp.intMinutes & "'" & VB6.Format(udtTemp.dblSeconds, strFormat(lngPrecision)) & """"
@@ -158,23 +159,23 @@ PROC_ERR:
         Call TrueHBody(strHBody, dblDate + dblTime, udtHBody, blnValid)
         If blnValid = False Then Exit Function
         ' Display horizon coordinates
-        sDMS.ToDMS(udtHBody.AzGeo, udtTemp, True)
+        sDMS.ToDMS(Math.Round(udtHBody.AzGeo * 3600, lngPrecision) / 3600, udtTemp, True)
         HorizonCoordinates = frmMain.UnTranslateHBody(strHBody) & strTexts(724 + intLanguage) & vbCrLf & strTexts(726 + intLanguage) & " " & udtTemp.intDegreesHours & "°" & udtTemp.intMinutes & "'" & VB6.Format(udtTemp.dblSeconds, strFormat(lngPrecision)) & """"
-        sDMS.ToDMS(udtHBody.AltGeo, udtTemp, True)
+        sDMS.ToDMS(Math.Round(udtHBody.AltGeo * 3600, lngPrecision) / 3600, udtTemp, True)
         HorizonCoordinates = HorizonCoordinates & " " & strTexts(728 + intLanguage) & " "
         If udtTemp.blnSign = False Then HorizonCoordinates = HorizonCoordinates & "-"
         HorizonCoordinates = HorizonCoordinates & udtTemp.intDegreesHours & "°" & udtTemp.intMinutes & "'" & VB6.Format(udtTemp.dblSeconds, strFormat(lngPrecision)) & """" & vbCrLf
         ' Same DistanceGeo limit as in EclipticCoordinates for the topocentric part.
         If udtHBody.DistanceGeo < 10000000000.0# Then
-            sDMS.ToDMS(udtHBody.AzTopo, udtTemp, True)
+            sDMS.ToDMS(Math.Round(udtHBody.AzTopo * 3600, lngPrecision) / 3600, udtTemp, True)
             HorizonCoordinates = HorizonCoordinates & frmMain.UnTranslateHBody(strHBody) & strTexts(730 + intLanguage) & vbCrLf & strTexts(726 + intLanguage) & " " & udtTemp.intDegreesHours & "°" & udtTemp.intMinutes & "'" & VB6.Format(udtTemp.dblSeconds, strFormat(lngPrecision)) & """"
-            sDMS.ToDMS(udtHBody.AltTopo, udtTemp, True)
+            sDMS.ToDMS(Math.Round(udtHBody.AltTopo * 3600, lngPrecision) / 3600, udtTemp, True)
             HorizonCoordinates = HorizonCoordinates & " " & strTexts(728 + intLanguage) & " "
             If udtTemp.blnSign = False Then HorizonCoordinates = HorizonCoordinates & "-"
             HorizonCoordinates = HorizonCoordinates & udtTemp.intDegreesHours & "°" & udtTemp.intMinutes & "'" & VB6.Format(udtTemp.dblSeconds, strFormat(lngPrecision)) & """" & vbCrLf
         End If
         If udtHBody.RefrValid = True Then
-            sDMS.ToDMS(udtHBody.AltRefr, udtTemp, True)
+            sDMS.ToDMS(Math.Round(udtHBody.AltRefr * 3600, If(udtHBody.AltRefr >= 1 Or lngPrecision = 0, lngPrecision, lngPrecision - 1)) / 3600, udtTemp, True)
             HorizonCoordinates = HorizonCoordinates & strTexts(732 + intLanguage) & vbCrLf & strTexts(730 + intLanguage) & " "
             HorizonCoordinates = HorizonCoordinates & udtTemp.intDegreesHours & "°" & udtTemp.intMinutes & "'"
             ' At 1° and above, the seconds keep full precision. Below 1° they get one decimal
@@ -192,9 +193,9 @@ PROC_ERR:
                 Call cMoon.BrightLimb(dblDate + dblTime, dblDist, dblAngSize, dblMag, dblK, blnValid, True)
                 If blnValid = False Then Exit Function
 
-                sDMS.ToDMS(dblK, udtTemp, True)
+                sDMS.ToDMS(Math.Round(dblK * 3600, lngPrecision) / 3600, udtTemp, True)
                 HorizonCoordinates = HorizonCoordinates & vbCrLf & strTexts(734 + intLanguage) & vbCrLf & strTexts(726 + intLanguage) & " " & udtTemp.intDegreesHours & "°" & udtTemp.intMinutes & "'" & VB6.Format(udtTemp.dblSeconds, strFormat(lngPrecision)) & """" & vbCrLf & "Altitude "
-                sDMS.ToDMS(dblMag, udtTemp, True)
+                sDMS.ToDMS(Math.Round(dblMag * 3600, If(dblMag >= 1 Or lngPrecision = 0, lngPrecision, lngPrecision - 1)) / 3600, udtTemp, True)
                 If udtTemp.blnSign = False Then HorizonCoordinates = HorizonCoordinates & "-"
                 HorizonCoordinates = HorizonCoordinates & udtTemp.intDegreesHours & "°" & udtTemp.intMinutes & "'"
                 If dblMag >= 1 Then

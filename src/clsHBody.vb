@@ -51,7 +51,7 @@ Partial Friend Class clsHBody
 				DistSize = DistSize & frmMain.UnTranslateHBody(strHBody)
 			End If
 			DistSize = DistSize & vbCrLf & strTexts(670 + intLanguage) & " " & VB6.Format(bodyData.DistanceGeo / PARSEC, strFormat(lngPrecision + 1)) & " " & strTexts(672 + intLanguage) & vbCrLf
-			dmsconv.ToDMS(bodyData.ElongationGeo, dmsValue, True)
+			dmsconv.ToDMS(Math.Round(bodyData.ElongationGeo * 3600, lngPrecision) / 3600, dmsValue, True)
 			DistSize = DistSize & strTexts(674 + intLanguage) & " " & dmsValue.intDegreesHours & "°" & dmsValue.intMinutes & "'" & VB6.Format(dmsValue.dblSeconds, strFormat(lngPrecision)) & """" & vbCrLf
 		Else
 			If intLanguage = 0 Then
@@ -67,15 +67,15 @@ Partial Friend Class clsHBody
 				DistSize = DistSize & frmMain.UnTranslateHBody(strHBody)
 			End If
             DistSize = DistSize & vbCrLf & strTexts(670 + intLanguage) & " " & VB6.Format(bodyData.DistanceGeo, strFormat(lngPrecision + 1)) & " " & strTexts(676 + intLanguage) & vbCrLf
-			dmsconv.ToDMS(bodyData.ElongationGeo, dmsValue, True)
+			dmsconv.ToDMS(Math.Round(bodyData.ElongationGeo * 3600, lngPrecision) / 3600, dmsValue, True)
             DistSize = DistSize & strTexts(678 + intLanguage) & " " & dmsValue.intDegreesHours & "°" & dmsValue.intMinutes & "'" & VB6.Format(dmsValue.dblSeconds, strFormat(lngPrecision)) & """" & vbCrLf
             ' Topocentric distance uses half the precision.
             DistSize = DistSize & strTexts(680 + intLanguage) & " " & VB6.Format(bodyData.DistanceTopo, strFormat(CInt(lngPrecision / 2))) & " " & strTexts(676 + intLanguage) & vbCrLf
-			dmsconv.ToDMS(bodyData.ElongationTopo, dmsValue, True)
+			dmsconv.ToDMS(Math.Round(bodyData.ElongationTopo * 3600, lngPrecision) / 3600, dmsValue, True)
             DistSize = DistSize & strTexts(682 + intLanguage) & " " & dmsValue.intDegreesHours & "°" & dmsValue.intMinutes & "'" & VB6.Format(dmsValue.dblSeconds, strFormat(lngPrecision))
 			' Turns the illuminated fraction k into the phase angle using cos(angle) = 2k - 1. For
 			' example, 1 gives 0°, 0.5 gives 90° and 0 gives 180°.
-			dmsconv.ToDMS(acosD((bodyData.Phase - 0.5) * 2), dmsValue, True)
+			dmsconv.ToDMS(Math.Round(acosD((bodyData.Phase - 0.5) * 2) * 3600, lngPrecision) / 3600, dmsValue, True)
 			DistSize = DistSize & vbCrLf & strTexts(684 + intLanguage) & " " & VB6.Format(bodyData.Phase * 100, strFormat(lngPrecision + 2)) & "% " & strTexts(686 + intLanguage) & " " & dmsValue.intDegreesHours & "°" & dmsValue.intMinutes & "'" & VB6.Format(dmsValue.dblSeconds, strFormat(lngPrecision)) & """" & vbCrLf
 		End If
 		
@@ -86,7 +86,7 @@ Partial Friend Class clsHBody
 			dmsValue.intMinutes = 0
 			dmsValue.dblSeconds = bodyData.Radius * 3600
 		Else
-			dmsconv.ToDMS(bodyData.Radius, dmsValue, True)
+			dmsconv.ToDMS(Math.Round(bodyData.Radius * 3600, lngPrecision) / 3600, dmsValue, True)
 		End If
 		
 		If dmsValue.intMinutes > 0 Then

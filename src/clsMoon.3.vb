@@ -122,7 +122,7 @@ ErrorHandler:
 		Dim DMS As New clsDMS
 		Dim udt As Main.DMS
 
-		DMS.ToDMS(dblHours, udt, True)
+		DMS.ToDMS(Math.Round(dblHours * 3600) / 3600, udt, True)
 		If Not udt.blnSign Then WriteDMSTime = "-" Else WriteDMSTime = ""
 
 		' Leading zero units are dropped: with no hours, minutes print without padding; with
