@@ -248,8 +248,8 @@ EvaluateError:
 			strMsgBox = strTexts(18 + intLanguage) '"Exit without accepting changes?"
 			MyMsgBox.ShowDialog()
 			If MyMsgBox.DialogResult = System.Windows.Forms.DialogResult.OK Then
-				' Set before DialogResult and Close so frmTime_FormClosed does not run the OK handler and accept
-				' the edited values.
+				' Set before DialogResult and Close so frmTime_FormClosed does not run the OK handler
+				' and accept the edited values.
 				blnCancelled = True
 				Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
 				' Cancel never reports a change, even when controls were edited.
