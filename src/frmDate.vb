@@ -256,9 +256,10 @@ ErrHandler:
         ' and year. The era counts only for Julian. The test "< DateType.gregorian" depends on the
         ' four day-count types coming before gregorian in DateType.
         blnChangedInput = udtDate.enmDateType <> cboType.SelectedIndex Or (udtDate.dblDayNumber <> CDbl(txtDayNo.Text) And cboType.SelectedIndex < DateType.gregorian) Or (cboType.SelectedIndex >= DateType.gregorian And (udtDate.intDateOfMonth <> CDbl(txtDate.Text) Or udtDate.intMonth <> cboMonth.SelectedIndex + 1 Or udtDate.intYear <> CDbl(txtYear.Text) Or (cboType.SelectedIndex = DateType.julian And udtDate.blnCE <> optCE.Checked)))
-        ' A changed date makes every saved visibility result, for stars 0 to intNStars, stale.
+        ' A changed date makes every saved visibility result stale: the bodies 0 to 6, then the
+        ' stars.
         If blnChangedInput Then
-            For i = 0 To intNStars
+            For i = 0 To 6 + intNStars
                 udtVisibilitySave(i).blnUpdated = False
             Next i
         End If

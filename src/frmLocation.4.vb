@@ -161,9 +161,9 @@ Partial Friend Class frmLocation
                 Main.udtLocation.udtLongitude.blnSign = optEast.Checked
                 Main.blnChangedInput = True
                 If Main.blnChangedInput = True Then
-                    ' Marks all seven saved visibility results (indices 0 to 6) as out of date, so
-                    ' they are recomputed for the new location.
-                    For intI = 0 To 6
+                    ' Marks every saved visibility result (the bodies 0 to 6, then the stars) as out
+                    ' of date, so they are recomputed for the new location.
+                    For intI = 0 To 6 + Main.intNStars
                         Main.udtVisibilitySave(intI).blnUpdated = False
                     Next intI
                 End If
@@ -244,7 +244,7 @@ Partial Friend Class frmLocation
                     (Main.udtLocation.blnDSTAuto <> optAuto.Checked)
                 ' As in DMS mode, a new place makes the saved visibility results out of date.
                 If Main.blnChangedInput Then
-                    For intI = 0 To 6
+                    For intI = 0 To 6 + Main.intNStars
                         Main.udtVisibilitySave(intI).blnUpdated = False
                     Next intI
                 End If

@@ -142,7 +142,7 @@ ErrorHandler:
             If (optOverall.Checked <> Main.udtObserver.blnOverall) Or (txtLevel.Text <> CStr(Main.udtObserver.dblLevel)) Then
                 Me.DialogResult = System.Windows.Forms.DialogResult.OK
                 ' The saved visibility results depend on the observer, so they are computed anew.
-                For intI = 0 To 6
+                For intI = 0 To 6 + Main.intNStars
                     Main.udtVisibilitySave(intI).blnUpdated = False
                 Next intI
             Else

@@ -102,9 +102,8 @@ Friend Class frmOptions
 	''' and 128 integrals go with optS0 to optS3.
 	''' </summary>
 	Private Function blnChanged() As Boolean
-        ' The CInt and CDbl parses need numeric text in both boxes. cmdOK_Click only calls this
-        ' after its numeric checks pass.
-        blnChanged = (udtObserver.blnWomen <> (chkWomen.CheckState = System.Windows.Forms.CheckState.Checked)) Or (udtObserver.lngNWitnesses <> CInt(txtNWitnesses.Text)) Or (udtObserver.lngPopulation <> CDbl(txtPopulation.Text)) Or (lngPrecision = 0 And opt0.Checked = False) Or (lngPrecision = 1 And opt1.Checked = False) Or (lngPrecision = 2 And opt2.Checked = False) Or (lngMoonCalcMode = 0 And optG0.Checked = False) Or (lngMoonCalcMode = 3 And OptG1.Checked = False) Or (lngPlotMode = 0 And optP0.Checked = False) Or (lngPlotMode = 1 And optP1.Checked = False) Or (lngPlotMode = 2 And optP2.Checked = False) Or (intNIntegrals = 16 And optS0.Checked = False) Or (intNIntegrals = 32 And optS1.Checked = False) Or (intNIntegrals = 64 And optS2.Checked = False) Or (intNIntegrals = 128 And optS3.Checked = False)
+        ' Val reads a non-numeric box as 0, so Cancel after a refused entry raises no error.
+        blnChanged = (udtObserver.blnWomen <> (chkWomen.CheckState = System.Windows.Forms.CheckState.Checked)) Or (udtObserver.lngNWitnesses <> Val(txtNWitnesses.Text)) Or (udtObserver.lngPopulation <> Val(txtPopulation.Text)) Or (lngPrecision = 0 And opt0.Checked = False) Or (lngPrecision = 1 And opt1.Checked = False) Or (lngPrecision = 2 And opt2.Checked = False) Or (lngMoonCalcMode = 0 And optG0.Checked = False) Or (lngMoonCalcMode = 3 And OptG1.Checked = False) Or (lngPlotMode = 0 And optP0.Checked = False) Or (lngPlotMode = 1 And optP1.Checked = False) Or (lngPlotMode = 2 And optP2.Checked = False) Or (intNIntegrals = 16 And optS0.Checked = False) Or (intNIntegrals = 32 And optS1.Checked = False) Or (intNIntegrals = 64 And optS2.Checked = False) Or (intNIntegrals = 128 And optS3.Checked = False)
     End Function
 	
 	
@@ -148,9 +147,9 @@ Friend Class frmOptions
 			If blnChanged() Then
 				blnChangedInput = True
 				Me.DialogResult = System.Windows.Forms.DialogResult.OK
-				' Marks all seven stored visibility results as out of date, so they are recomputed
-				' with the new settings.
-				For lngL = 0 To 6
+				' Marks every stored visibility result, stars included, as out of date, so they are
+				' recomputed with the new settings.
+				For lngL = 0 To 6 + intNStars
 					udtVisibilitySave(lngL).blnUpdated = False
 				Next lngL
                 ' Under Option Strict Off, a Checked state (non-zero) converts to True.

@@ -239,12 +239,12 @@ EvaluateError:
 	''' <summary>
 	''' Asks for confirmation only if a control differs from udtTime. In the comparison, And binds
 	''' tighter than Or: the mode counts only for indices below 4, and a.m./p.m. counts only in
-	''' 12-hour mode and not for GMST or LST. The text boxes are read with CDbl, so they must hold
-	''' numbers.
+	''' 12-hour mode and not for GMST or LST. The text boxes are read with Val, so a non-numeric box
+	''' raises no error.
 	''' </summary>
 	Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
 		'Cancel input of time
-		If (udtTime.bln24Hr <> opt24Hr.Checked) And (cboTimeType.SelectedIndex < 4) Or (udtTime.blnPM <> optPM.Checked) And Not (opt24Hr.Checked) And (cboTimeType.SelectedIndex <> 4) And (cboTimeType.SelectedIndex <> 5) Or (udtTime.blnSecondTime <> opt2.Checked) Or (CInt(udtTime.enmTimeType) <> cboTimeType.SelectedIndex) Or (udtTime.udtDms.dblSeconds <> CDbl(txtSeconds.Text)) Or (udtTime.udtDms.intDegreesHours <> CDbl(txtHours.Text)) Or (udtTime.udtDms.intMinutes <> CDbl(txtMinutes.Text)) Then
+		If (udtTime.bln24Hr <> opt24Hr.Checked) And (cboTimeType.SelectedIndex < 4) Or (udtTime.blnPM <> optPM.Checked) And Not (opt24Hr.Checked) And (cboTimeType.SelectedIndex <> 4) And (cboTimeType.SelectedIndex <> 5) Or (udtTime.blnSecondTime <> opt2.Checked) Or (CInt(udtTime.enmTimeType) <> cboTimeType.SelectedIndex) Or (udtTime.udtDms.dblSeconds <> Val(txtSeconds.Text)) Or (udtTime.udtDms.intDegreesHours <> Val(txtHours.Text)) Or (udtTime.udtDms.intMinutes <> Val(txtMinutes.Text)) Then
 			strMsgBox = strTexts(18 + intLanguage) '"Exit without accepting changes?"
 			MyMsgBox.ShowDialog()
 			If MyMsgBox.DialogResult = System.Windows.Forms.DialogResult.OK Then
@@ -333,7 +333,7 @@ EvaluateError:
 			If blnChangedInput Then
 				Me.DialogResult = System.Windows.Forms.DialogResult.OK
 				'Set time to updated
-				For intIndex = 0 To 6
+				For intIndex = 0 To 6 + intNStars
 					udtVisibilitySave(intIndex).blnUpdated = False
 				Next intIndex
 				'Set time parameters

@@ -581,7 +581,7 @@ ErrorHandler:
                 If blnChanged() Then
                     Me.DialogResult = System.Windows.Forms.DialogResult.OK
                     ' invalidate weather camera option
-                    For intCounter = 0 To 6
+                    For intCounter = 0 To 6 + intNStars
                         udtVisibilitySave(intCounter).blnUpdated = False
                     Next intCounter
 
@@ -929,9 +929,9 @@ ErrorHandler:
 
     Private Function blnChanged() As Boolean
 
-        ' Compares stored settings with the boxes. All nine boxes must hold numeric text, since
-        ' CDbl raises an error otherwise. A basis change alone counts as a change.
-        blnChanged = ((udtWeather.udtBasis <> cboBasis.SelectedIndex) Or (udtWeather.udtClimate.udtTemperature.dblMean <> CDbl(txtTM.Text)) Or (udtWeather.udtClimate.udtPressure.dblMean <> CDbl(txtPM.Text)) Or (udtWeather.udtClimate.udtHumidity.dblMean <> CDbl(txtHM.Text)) Or (udtWeather.udtClimate.udtTemperature.dblDailyRange <> CDbl(txtTD.Text)) Or (udtWeather.udtClimate.udtPressure.dblDailyRange <> CDbl(txtPD.Text)) Or (udtWeather.udtClimate.udtHumidity.dblDailyRange <> CDbl(txtHD.Text)) Or (udtWeather.udtClimate.udtTemperature.dblAnnualRange <> CDbl(txtTA.Text)) Or (udtWeather.udtClimate.udtPressure.dblAnnualRange <> CDbl(txtPA.Text)) Or (udtWeather.udtClimate.udtHumidity.dblAnnualRange <> CDbl(txtHA.Text)))
+        ' Compares stored settings with the boxes. Val reads a non-numeric box as 0, so Cancel
+        ' after a refused entry raises no error. A basis change alone counts as a change.
+        blnChanged = ((udtWeather.udtBasis <> cboBasis.SelectedIndex) Or (udtWeather.udtClimate.udtTemperature.dblMean <> Val(txtTM.Text)) Or (udtWeather.udtClimate.udtPressure.dblMean <> Val(txtPM.Text)) Or (udtWeather.udtClimate.udtHumidity.dblMean <> Val(txtHM.Text)) Or (udtWeather.udtClimate.udtTemperature.dblDailyRange <> Val(txtTD.Text)) Or (udtWeather.udtClimate.udtPressure.dblDailyRange <> Val(txtPD.Text)) Or (udtWeather.udtClimate.udtHumidity.dblDailyRange <> Val(txtHD.Text)) Or (udtWeather.udtClimate.udtTemperature.dblAnnualRange <> Val(txtTA.Text)) Or (udtWeather.udtClimate.udtPressure.dblAnnualRange <> Val(txtPA.Text)) Or (udtWeather.udtClimate.udtHumidity.dblAnnualRange <> Val(txtHA.Text)))
     End Function
 
 End Class

@@ -250,9 +250,10 @@ Public Class DialogTests
     ' Opens a dialog modally through its button in the main window, as the user does, and lets act
     ' work it once, outside the timer's tick so that its own message boxes are answered too. A
     ' dialog still open after act is cancelled, so that a failing test ends.
-    Private Shared Sub Modal(ByVal cmd As Button, ByVal act As Action(Of Form))
+    ' The texts of the message boxes that were answered are returned.
+    Private Shared Function Modal(ByVal cmd As Button, ByVal act As Action(Of Form)) As List(Of String)
         Dim intState As Integer
-        Answering(AddressOf cmd.PerformClick, drive:=
+        Return Answering(AddressOf cmd.PerformClick, drive:=
             Sub(box)
                 If intState = 0 Then
                     intState = 1
@@ -264,7 +265,7 @@ Public Class DialogTests
                     box.DialogResult = DialogResult.Cancel
                 End If
             End Sub)
-    End Sub
+    End Function
 
     <Fact>
     Public Sub CancelInTheModalDialogsKeepsTheOldValues()
@@ -293,6 +294,104 @@ Public Class DialogTests
         Assert.Equal(enmBasis, Main.udtWeather.udtBasis)
         Assert.Equal(udtObserver.blnOverall, Main.udtObserver.blnOverall)
         Assert.Equal(lngMode, Main.lngMoonCalcMode)
+    End Sub
+
+    ' Types abc into the box, presses OK and then Cancel, and keeps the result Cancel leaves (Abort
+    ' where Cancel raised an error, which would end the program; the old text then lets it close).
+    Private Shared Sub CancelAfterAbc(ByVal box As Form, ByVal txt As TextBox, ByVal cmdOK As Button, ByVal cmdCancel As Button,
+                                      ByVal results As List(Of DialogResult))
+        Dim strOld As String = txt.Text
+        txt.Text = "abc"
+        cmdOK.PerformClick()
+        Try
+            cmdCancel.PerformClick()
+            results.Add(box.DialogResult)
+        Catch ex As InvalidCastException
+            results.Add(DialogResult.Abort)
+            txt.Text = strOld
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CancelAfterARefusedEntryClosesWithTheOldValues()
+        Dim window As frmMain = MainWindowTests.StartedMainWindow()
+        Dim intHour As Short = Main.udtTime.udtDms.intDegreesHours
+        Dim dblMean As Double = Main.udtWeather.udtClimate.udtTemperature.dblMean
+        Dim lngWitnesses As Integer = Main.udtObserver.lngNWitnesses
+        Dim results As New List(Of DialogResult)
+        Dim texts As List(Of String) = Modal(window.cmdChangeTime, Sub(box) CancelAfterAbc(box, DirectCast(box, frmTime).txtHours,
+            DirectCast(box, frmTime).cmdOK, DirectCast(box, frmTime).cmdCancel, results))
+        texts.AddRange(Modal(window.cmdChangeWeather, Sub(box) CancelAfterAbc(box, DirectCast(box, frmWeather).txtTM,
+            DirectCast(box, frmWeather).cmdOK, DirectCast(box, frmWeather).cmdCancel, results)))
+        texts.AddRange(Modal(window.cmdOptions, Sub(box) CancelAfterAbc(box, DirectCast(box, frmOptions).txtNWitnesses,
+            DirectCast(box, frmOptions).cmdOK, DirectCast(box, frmOptions).cmdCancel, results)))
+        Assert.Equal({DialogResult.Cancel, DialogResult.Cancel, DialogResult.Cancel}, results.ToArray())
+        Assert.Contains(texts, Function(t) t.Contains(Main.strTexts(504)))
+        Assert.Contains(texts, Function(t) t.Contains(Main.strTexts(454)))
+        Assert.Equal(intHour, Main.udtTime.udtDms.intDegreesHours)
+        Assert.Equal(dblMean, Main.udtWeather.udtClimate.udtTemperature.dblMean)
+        Assert.Equal(lngWitnesses, Main.udtObserver.lngNWitnesses)
+    End Sub
+
+    <Fact>
+    Public Sub EveryDialogMarksTheStarsResultsOutOfDate()
+        ' Sirius's visibility right after the location OK is the new place's own, as computed anew.
+        Dim window As frmMain = MainWindowTests.StartedMainWindow()
+        window.optBody.Checked = True
+        MainWindowTests.SetMoment(window, 2026, 12, 15, 12, Main.TimeType.localt)
+        For i As Integer = 0 To 66
+            Main.udtVisibilitySave(i).blnUpdated = False
+        Next
+        MainWindowTests.Choose(window, window.cboOption.Items.IndexOf("Sirius"), 7)
+        LunaCal.My.MyProject.Forms.frmLocation = Nothing
+        Try
+            Modal(window.cmdChangeLocation, Sub(box)
+                                                DirectCast(box, frmLocation).cboCountry.SelectedIndex = 1
+                                                DirectCast(box, frmLocation).cmdOK.PerformClick()
+                                            End Sub)
+            Dim strReport As String = window.lblOutput3.Text
+            For i As Integer = 0 To 66
+                Main.udtVisibilitySave(i).blnUpdated = False
+            Next
+            window.Evaluate(False)
+            Assert.Equal(window.lblOutput3.Text, strReport)
+        Finally
+            IO.File.Delete("Curloc.txt")
+            window.GetLastLocation(Main.udtDate.dblDayNumber)
+        End Try
+        ' The other dialogs and the date mark every slot in use, the last star's included.
+        MainWindowTests.Choose(window, 0, 3)
+        LunaCal.My.MyProject.Forms.frmDate = Nothing
+        Dim changes As New Dictionary(Of Button, Action(Of Form)) From {
+            {window.cmdChangeTime, Sub(box)
+                                       DirectCast(box, frmTime).txtHours.Text = "13"
+                                       DirectCast(box, frmTime).cmdOK.PerformClick()
+                                   End Sub},
+            {window.cmdChangeWeather, Sub(box)
+                                          DirectCast(box, frmWeather).cboBasis.SelectedIndex = Main.WeatherBasis.fixedw
+                                          DirectCast(box, frmWeather).txtTM.Text = "21"
+                                          DirectCast(box, frmWeather).cmdOK.PerformClick()
+                                      End Sub},
+            {window.cmdOptions, Sub(box)
+                                    DirectCast(box, frmOptions).optG0.Checked = Main.lngMoonCalcMode = 3
+                                    DirectCast(box, frmOptions).OptG1.Checked = Main.lngMoonCalcMode = 0
+                                    DirectCast(box, frmOptions).cmdOK.PerformClick()
+                                End Sub},
+            {window.cmdObserver, Sub(box)
+                                     DirectCast(box, frmObserver).optPersonal.Checked = Main.udtObserver.blnOverall
+                                     DirectCast(box, frmObserver).cmdOK.PerformClick()
+                                 End Sub},
+            {window.cmdChangeDate, Sub(box)
+                                       DirectCast(box, frmDate).txtDate.Text = "16"
+                                       DirectCast(box, frmDate).cmdOK.PerformClick()
+                                   End Sub}}
+        For Each change In changes
+            For i As Integer = 0 To 66
+                Main.udtVisibilitySave(i).blnUpdated = True
+            Next
+            Modal(change.Key, change.Value)
+            Assert.False(Main.udtVisibilitySave(6 + Main.intNStars).blnUpdated, change.Key.Name)
+        Next
     End Sub
 
     <Fact>
