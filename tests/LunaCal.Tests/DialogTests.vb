@@ -267,6 +267,13 @@ Public Class DialogTests
             End Sub)
     End Function
 
+    ' Marks every saved visibility result up to date or out of date.
+    Private Shared Sub MarkSaved(ByVal blnUpdated As Boolean)
+        For i As Integer = 0 To 66
+            Main.udtVisibilitySave(i).blnUpdated = blnUpdated
+        Next
+    End Sub
+
     <Fact>
     Public Sub CancelInTheModalDialogsKeepsTheOldValues()
         Dim window As frmMain = MainWindowTests.StartedMainWindow()
@@ -339,9 +346,7 @@ Public Class DialogTests
         Dim window As frmMain = MainWindowTests.StartedMainWindow()
         window.optBody.Checked = True
         MainWindowTests.SetMoment(window, 2026, 12, 15, 12, Main.TimeType.localt)
-        For i As Integer = 0 To 66
-            Main.udtVisibilitySave(i).blnUpdated = False
-        Next
+        MarkSaved(False)
         MainWindowTests.Choose(window, window.cboOption.Items.IndexOf("Sirius"), 7)
         LunaCal.My.MyProject.Forms.frmLocation = Nothing
         Try
@@ -350,9 +355,7 @@ Public Class DialogTests
                                                 DirectCast(box, frmLocation).cmdOK.PerformClick()
                                             End Sub)
             Dim strReport As String = window.lblOutput3.Text
-            For i As Integer = 0 To 66
-                Main.udtVisibilitySave(i).blnUpdated = False
-            Next
+            MarkSaved(False)
             window.Evaluate(False)
             Assert.Equal(window.lblOutput3.Text, strReport)
         Finally
@@ -386,9 +389,7 @@ Public Class DialogTests
                                        DirectCast(box, frmDate).cmdOK.PerformClick()
                                    End Sub}}
         For Each change In changes
-            For i As Integer = 0 To 66
-                Main.udtVisibilitySave(i).blnUpdated = True
-            Next
+            MarkSaved(True)
             Modal(change.Key, change.Value)
             Assert.False(Main.udtVisibilitySave(6 + Main.intNStars).blnUpdated, change.Key.Name)
         Next
@@ -429,9 +430,7 @@ Public Class DialogTests
         Dim window As frmMain = MainWindowTests.StartedMainWindow()
         window.optBody.Checked = True
         MainWindowTests.SetMoment(window, 2024, 7, 15, 12, Main.TimeType.localt)
-        For i As Integer = 0 To 66
-            Main.udtVisibilitySave(i).blnUpdated = False
-        Next
+        MarkSaved(False)
         MainWindowTests.Choose(window, window.cboOption.Items.IndexOf("Mercury"), 7)
         Dim strOverall As String = window.lblOutput3.Text
         Modal(window.cmdObserver, Sub(box)
