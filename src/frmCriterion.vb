@@ -137,6 +137,10 @@ Friend Class frmCriterion
             ' DialogResult OK is set only after Evaluate accepted and stored the input; on
             ' rejection the form stays open and shows the collected messages.
             Me.DialogResult = Windows.Forms.DialogResult.OK
+            ' The saved visibility results depend on the criterion, so they are computed anew.
+            For intI As Integer = 0 To 6 + Main.intNStars
+                Main.udtVisibilitySave(intI).blnUpdated = False
+            Next intI
             Me.Close()
         Else
             MsgBox(strError)

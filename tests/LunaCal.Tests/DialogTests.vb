@@ -396,6 +396,32 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub CriterionOkRecomputesTheMoonsVisibility()
+        ' The crescent's first evening; the report right after OK is the new criterion's own.
+        Dim window As frmMain = MainWindowTests.StartedMainWindow()
+        Dim lngMode As Integer = Main.lngMoonCalcMode
+        Dim intType As Short = Main.udtCriterion.intType
+        Main.lngMoonCalcMode = 3
+        window.optBody.Checked = True
+        MainWindowTests.SetMoment(window, 2026, 12, 10, 12, Main.TimeType.localt)
+        MainWindowTests.Choose(window, 1, 7)
+        Try
+            Modal(window.cmdCriterion, Sub(box)
+                                           DirectCast(box, frmCriterion).cboType.SelectedIndex = (intType + 1) Mod 8
+                                           DirectCast(box, frmCriterion).cmdOK.PerformClick()
+                                       End Sub)
+            Dim strReport As String = window.lblOutput3.Text
+            MarkSaved(False)
+            window.Evaluate(False)
+            Assert.Equal(window.lblOutput3.Text, strReport)
+        Finally
+            Main.lngMoonCalcMode = lngMode
+            Main.udtCriterion.intType = intType
+            MarkSaved(False)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub LocationInDecimalDegreesMovesTheMainWindow()
         Dim window As frmMain = MainWindowTests.StartedMainWindow()
         ' A new dialog, as at the first Change of a started program: the tests above show this one
