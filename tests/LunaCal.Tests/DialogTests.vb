@@ -274,6 +274,16 @@ Public Class DialogTests
         Next
     End Sub
 
+    ' Works a dialog as Modal does, then checks that the report shown right after it equals the one
+    ' computed anew with every saved result out of date.
+    Private Shared Sub ShownAsComputedAnew(ByVal window As frmMain, ByVal cmd As Button, ByVal act As Action(Of Form))
+        Modal(cmd, act)
+        Dim strReport As String = window.lblOutput3.Text
+        MarkSaved(False)
+        window.Evaluate(False)
+        Assert.Equal(window.lblOutput3.Text, strReport)
+    End Sub
+
     <Fact>
     Public Sub CancelInTheModalDialogsKeepsTheOldValues()
         Dim window As frmMain = MainWindowTests.StartedMainWindow()
@@ -350,14 +360,10 @@ Public Class DialogTests
         MainWindowTests.Choose(window, window.cboOption.Items.IndexOf("Sirius"), 7)
         LunaCal.My.MyProject.Forms.frmLocation = Nothing
         Try
-            Modal(window.cmdChangeLocation, Sub(box)
-                                                DirectCast(box, frmLocation).cboCountry.SelectedIndex = 1
-                                                DirectCast(box, frmLocation).cmdOK.PerformClick()
-                                            End Sub)
-            Dim strReport As String = window.lblOutput3.Text
-            MarkSaved(False)
-            window.Evaluate(False)
-            Assert.Equal(window.lblOutput3.Text, strReport)
+            ShownAsComputedAnew(window, window.cmdChangeLocation, Sub(box)
+                                                                      DirectCast(box, frmLocation).cboCountry.SelectedIndex = 1
+                                                                      DirectCast(box, frmLocation).cmdOK.PerformClick()
+                                                                  End Sub)
         Finally
             IO.File.Delete("Curloc.txt")
             window.GetLastLocation(Main.udtDate.dblDayNumber)
@@ -406,14 +412,10 @@ Public Class DialogTests
         MainWindowTests.SetMoment(window, 2026, 12, 10, 12, Main.TimeType.localt)
         MainWindowTests.Choose(window, 1, 7)
         Try
-            Modal(window.cmdCriterion, Sub(box)
-                                           DirectCast(box, frmCriterion).cboType.SelectedIndex = (intType + 1) Mod 8
-                                           DirectCast(box, frmCriterion).cmdOK.PerformClick()
-                                       End Sub)
-            Dim strReport As String = window.lblOutput3.Text
-            MarkSaved(False)
-            window.Evaluate(False)
-            Assert.Equal(window.lblOutput3.Text, strReport)
+            ShownAsComputedAnew(window, window.cmdCriterion, Sub(box)
+                                                                 DirectCast(box, frmCriterion).cboType.SelectedIndex = (intType + 1) Mod 8
+                                                                 DirectCast(box, frmCriterion).cmdOK.PerformClick()
+                                                             End Sub)
         Finally
             Main.lngMoonCalcMode = lngMode
             Main.udtCriterion.intType = intType
