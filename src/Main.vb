@@ -1110,11 +1110,13 @@ L0:     If Err.Number = vbObjectError + 1 Then
         dblTrX = 0
         Dim dblTrByY As Double = 0.0#
         Dim dblTrY As Double = 0.0#
+        Dim dblTrY2 As Double = 0.0#
         For i = 0 To intN - 1
             dblTrX2 += Square(dblX(i))
             dblTrX += dblX(i)
             dblTrByY += dblX(i) * dblY(i)
             dblTrY += dblY(i)
+            dblTrY2 += Square(dblY(i))
         Next i
         ' D is 0 when all x values are equal or intN < 2. The Double divisions then give Infinity
         ' or NaN, not an exception.
@@ -1127,7 +1129,7 @@ L0:     If Err.Number = vbObjectError + 1 Then
         Next i
         ' Divides by intN, not intN - 2.
         dblSD = Math.Sqrt(dblSD / intN)
-        dblR2 = Square(dblTrX) / intN / dblTrX2
+        dblR2 = Square(intN * dblTrByY - dblTrX * dblTrY) / dblD / (intN * dblTrY2 - Square(dblTrY))
         ' -Σx/D is the factor that scales the residual variance into the covariance of dblA and
         ' dblB.
         dblCOV = -dblTrX / dblD
