@@ -42,11 +42,12 @@ Friend Class clsDMS
 
         Exit Function
 Err_Handler:
-        ' A range error is only shown, and the result stays 0. Other errors are printed and raised
-        ' again.
+        ' A range error is shown and clears blnValid, and the result stays 0. Other errors are
+        ' printed and raised again.
         If Err.Number = -2147221503 Then
             MsgBox("Error in " & Err.Source & ", " & Err.Description & _
                    vbNewLine & "Data from last saved location corrupted or missing. Loading default location.")
+            blnValid = False
         Else
             Debug.Print(TabLayout(Err.Number, Err.Source, Err.Description))
             Err.Raise(Err.Number)
@@ -78,6 +79,7 @@ Err_Handler:
             udtDms.dblSeconds = (Math.Abs(intX) Mod 600) / 10
         Else
             ' Minutes are rounded to the nearest whole minute, so seconds must stay 0.
+            udtDms.intDegreesHours = CShort(Int(Int(Math.Abs(intX / 600) + 0.5) / 60))
             udtDms.intMinutes = CShort(Int(Math.Abs(intX / 600) + 0.5) Mod 60)
             udtDms.dblSeconds = 0
         End If
