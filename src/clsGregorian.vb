@@ -30,7 +30,7 @@ Friend Class clsGregorian
 			If Not blnValid Then Exit Function
 			
 			' This is a one-entry cache of the last conversion.
-			If gregoriancopy.intDateOfMonth = .intDateOfMonth And gregoriancopy.intMonth = .intMonth And gregoriancopy.intYear = .intYear Then
+			If gregoriancopy.intDateOfMonth = .intDateOfMonth And gregoriancopy.intMonth = .intMonth And gregoriancopy.intYear = .intYear And gregoriancopy.blnCE = .blnCE Then
 				lngResult = lngresultcopy
 			Else
 				Dim inty As Integer ' intY is gregorian year, may be negative: there is no 0 CE
@@ -293,14 +293,14 @@ err_:
 		' fall in the month of the date.
 		If intMonth = udt.intMonth - 1 And intDateOfMonth > DaysInGregorianMonth(intMonth, udt.intYear, blnValid) - 6 Then
 			If Not blnValid Then Exit Function
-			intTempDateOfMonth = intDateOfMonth - DaysInGregorianMonth(intMonth, Int(dblDate / 365.2425), blnValid)
+			intTempDateOfMonth = intDateOfMonth - DaysInGregorianMonth(intMonth, udt.intYear, blnValid)
 			If Not blnValid Then Exit Function
 			intPreviousDoM = udt.intDateOfMonth
 			intPreviousMonth = udt.intMonth
 			If intTempDateOfMonth > 0 Then 'further month added to previous month
 				udt.intDateOfMonth = intTempDateOfMonth
 			Else
-				intDateOfMonth = intTempDateOfMonth + DaysInGregorianMonth(intMonth, Int(dblDate / 365.2425), blnValid)
+				udt.intDateOfMonth = intTempDateOfMonth + DaysInGregorianMonth(intMonth, udt.intYear, blnValid)
 				udt.intMonth = udt.intMonth - 1
 			End If
 			intTempDateOfMonth = intTempDateOfMonth + MyMod(intDayOfWeek - fixed_DayOfWeek(gregorian_fixed(udt, blnValid)), 7)
