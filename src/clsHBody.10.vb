@@ -204,6 +204,9 @@ Partial Friend Class clsHBody
 				Else
 					THB(1) = CDbl((dblTMin + dblTMax) / 2)
 					PHB(1) = HBProbVis(strHBody, THB(1), blnValid)
+					If Not blnValid Then
+						Exit Function
+					End If
 					' Bisection stops within dblLim of the target or once the interval is below
 					' 1e-7.
 					Do While Math.Abs(PHB(1) - dblPTarget) > dblLim And THB(2) - THB(0) > 0.0000001#
