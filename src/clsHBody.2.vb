@@ -94,6 +94,10 @@ Partial Class clsHBody
                 dblRadiusKm = 120536
             Case Else
                 '*** Star
+                If Not blnStarRead Then
+                    ReadHBody("Star", udtMercury, lngMoonLR, lngMoonB, udtStar)
+                    blnStarRead = True
+                End If
                 intI = 0
                 ' The loop stops at index intNStars - 1, so udtStar is never indexed past the last
                 ' entry. With one star or none, only udtStar(0) is compared.
@@ -241,7 +245,7 @@ Partial Class clsHBody
                     udtHBody.EclLong = dblL2 + (udtHBody.EclLong + 3958 * sinD(dblA1) + 1962 * sinD(dblL2 - dblF) + 318 * sinD(dblA2)) / 1000000.0#
 
                     dblOM1 = 125.04 - 1934.136 * dblT
-                    udtHBody.EclLong = FracCirc(udtHBody.EclLong - 0.00569 * Math.Cos(dblE) - 0.00478 * sinD(dblOM1))
+                    udtHBody.EclLong = FracCirc(udtHBody.EclLong - 0.00569 * cosD(dblE) - 0.00478 * sinD(dblOM1))
 
                     udtHBody.EclDecl = (udtHBody.EclDecl - 2235 * sinD(dblL2) + 382 * sinD(dblA3) + _
                           175 * sinD(dblA1 - dblF) + 175 * sinD(dblA1 + dblF) + _
@@ -257,13 +261,13 @@ Partial Class clsHBody
                     TrueHBody("Sun", dblFix, udtSun, blnValid) : If Not blnValid Then Exit Sub
                     udtHBody.EclElong = FracCirc2(udtHBody.EclLong - udtSun.EclLong)
                     udtHBody.EclElongTopo = FracCirc2(udtHBody.EclLongTopo - udtSun.EclLongTopo)
-                    udtHBody.ElongationGeo = sinD(udtHBody.DeclGeo) * sinD(udtSun.DeclTopo) + cosD(udtHBody.DeclGeo) * cosD(udtSun.DeclGeo) * cosD(udtHBody.RAGeo - udtSun.RAGeo)
+                    udtHBody.ElongationGeo = sinD(udtHBody.DeclGeo) * sinD(udtSun.DeclGeo) + cosD(udtHBody.DeclGeo) * cosD(udtSun.DeclGeo) * cosD(udtHBody.RAGeo - udtSun.RAGeo)
                     ' Near zero separation, acos of a value close to 1 loses precision. Above
                     ' 0.999995, which is about 0.18 degrees, a flat-sky estimate from the RA and
                     ' declination differences is used instead. A value at or below -1 is clamped
                     ' to 180 so acos never gets an argument outside its domain.
                     If udtHBody.ElongationGeo > 0.999995 Then
-                        udtHBody.ElongationGeo = Math.Sqrt(Square(udtSun.RAGeo - udtHBody.RATopo) * cosD((udtHBody.DeclGeo + udtSun.DeclGeo) / 2.0#) + Square(udtHBody.DeclGeo - udtSun.DeclGeo))
+                        udtHBody.ElongationGeo = Math.Sqrt(Square(udtSun.RAGeo - udtHBody.RAGeo) * cosD((udtHBody.DeclGeo + udtSun.DeclGeo) / 2.0#) + Square(udtHBody.DeclGeo - udtSun.DeclGeo))
                     ElseIf udtHBody.ElongationGeo <= -1.0# Then
                         udtHBody.ElongationGeo = 180.0#
                     Else
@@ -347,9 +351,9 @@ Partial Class clsHBody
                 '*** Calculate elongation (angle from Sun)
                 udtHBody.EclElong = FracCirc2(udtHBody.EclLong - udtSun.EclLong)
                 udtHBody.EclElongTopo = FracCirc2(udtHBody.EclLongTopo - udtSun.EclLongTopo)
-                udtHBody.ElongationGeo = sinD(udtHBody.DeclGeo) * sinD(udtSun.DeclTopo) + cosD(udtHBody.DeclGeo) * cosD(udtSun.DeclGeo) * cosD(udtHBody.RAGeo - udtSun.RAGeo)
+                udtHBody.ElongationGeo = sinD(udtHBody.DeclGeo) * sinD(udtSun.DeclGeo) + cosD(udtHBody.DeclGeo) * cosD(udtSun.DeclGeo) * cosD(udtHBody.RAGeo - udtSun.RAGeo)
                 If udtHBody.ElongationGeo > 0.999995 Then
-                    udtHBody.ElongationGeo = Math.Sqrt(Square(udtSun.RAGeo - udtHBody.RATopo) * cosD((udtHBody.DeclGeo + udtSun.DeclGeo) / 2.0#) + Square(udtHBody.DeclGeo - udtSun.DeclGeo))
+                    udtHBody.ElongationGeo = Math.Sqrt(Square(udtSun.RAGeo - udtHBody.RAGeo) * cosD((udtHBody.DeclGeo + udtSun.DeclGeo) / 2.0#) + Square(udtHBody.DeclGeo - udtSun.DeclGeo))
                 ElseIf udtHBody.ElongationGeo <= -1.0# Then
                     udtHBody.ElongationGeo = 180.0#
                 Else
@@ -450,9 +454,9 @@ Partial Class clsHBody
                 TrueHBody("Sun", dblFix, udtSun, blnValid) : If Not blnValid Then Exit Sub
                 udtHBody.EclElong = FracCirc2(udtHBody.EclLong - udtSun.EclLong)
                 udtHBody.EclElongTopo = FracCirc2(udtHBody.EclLongTopo - udtSun.EclLongTopo)
-                udtHBody.ElongationGeo = sinD(udtHBody.DeclGeo) * sinD(udtSun.DeclTopo) + cosD(udtHBody.DeclGeo) * cosD(udtSun.DeclGeo) * cosD(udtHBody.RAGeo - udtSun.RAGeo)
+                udtHBody.ElongationGeo = sinD(udtHBody.DeclGeo) * sinD(udtSun.DeclGeo) + cosD(udtHBody.DeclGeo) * cosD(udtSun.DeclGeo) * cosD(udtHBody.RAGeo - udtSun.RAGeo)
                 If udtHBody.ElongationGeo > 0.999995 Then
-                    udtHBody.ElongationGeo = Math.Sqrt(Square(udtSun.RAGeo - udtHBody.RATopo) * cosD((udtHBody.DeclGeo + udtSun.DeclGeo) / 2.0#) + Square(udtHBody.DeclGeo - udtSun.DeclGeo))
+                    udtHBody.ElongationGeo = Math.Sqrt(Square(udtSun.RAGeo - udtHBody.RAGeo) * cosD((udtHBody.DeclGeo + udtSun.DeclGeo) / 2.0#) + Square(udtHBody.DeclGeo - udtSun.DeclGeo))
                 ElseIf udtHBody.ElongationGeo <= -1.0# Then
                     udtHBody.ElongationGeo = 180.0#
                 Else
