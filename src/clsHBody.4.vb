@@ -245,7 +245,7 @@ ErrorHandler:
 
 			' For small angles use other formula
 			If dblY > 0.999995 Then
-				dblPi = Sqrt(Square(.HourAngGeo) * cosD((dblLatitude + .DeclTopo) / 2) + Square(dblLatitude - .DeclTopo))
+				dblPi = Sqrt(Square(.HourAngGeo * cosD((dblLatitude + .DeclTopo) / 2)) + Square(dblLatitude - .DeclTopo))
 			ElseIf dblY <= -1 Then
 				dblPi = 180
 			Else
@@ -384,7 +384,7 @@ ErrorHandler:
 			If dblAltitude >= 4 Then
 				' Closed formula in arcminutes, divided by 60 to give degrees. At 10 degrees it
 				' gives about 5.41 arcminutes before the scale factors.
-				Refract = (1.02) / tanD(dblAltitude + 10.3 / (dblAltitude + 5.11)) / 60 * 273.15 / 283.15
+				Refract = (1.02) / tanD(dblAltitude + 10.3 / (dblAltitude + 5.11)) / 60 * 283.15 / 273.15
 			ElseIf dblAltitude < -1.626 - 1.1 * System.Math.Sqrt(Abs(udtLocation.dblHeight) / 1000) Or dblAltitude < -6 Then
 				blnRefrValid = False
 				Refract = 0
