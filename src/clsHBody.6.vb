@@ -239,7 +239,7 @@ L_ErrorHandler:
                     dblFracVisible = 0.00000001
                 ElseIf dblInnerOverlap < 0 Then
                     ' Annular eclipse
-                    dblFracVisible = Square((udtHBody.Radius - udtMoon.Radius) / udtHBody.Radius)
+                    dblFracVisible = 1 - Square(udtMoon.Radius / udtHBody.Radius)
                     If dblFracVisible < 0.00000001 Then dblFracVisible = 0.00000001
                 ElseIf dblOverlap > 0 Then
                     ' Partial eclipse: area of the overlapping segments of the two disks
@@ -325,7 +325,7 @@ L_ErrorHandler:
                     CoefMoonMagnitude(1) = dblMoonMag(0, DegMoonIdx + 1)
                     CoefMoonMagnitude(2) = dblMoonMag(0, DegMoonIdx + 2)
                 End If
-                TrueHBody("Sun", dblDate + dblTime, udtSun, blnValid)
+                TrueHBody("Sun", dblFix, udtSun, blnValid)
                 If Not blnValid Then Exit Function
                 ' Moon-Sun distance in AU
                 dblAngleObjEarthSun = Math.Sqrt(Square(udtHBody.DistanceTopo) + Square(udtSun.DistanceTopo) - 2 * udtHBody.DistanceTopo * udtSun.DistanceTopo * cosD(udtHBody.ElongationTopo)) / 149597870.0
@@ -379,13 +379,13 @@ L_ErrorHandler:
                         Magnitude = -8.93 + 5 * Log10(dblDistProduct)
                     Case "Saturn"
                         ' Saturn with its rings
-                        dblJ2000 = ToJ2000(dblDate + dblTime, blnValid)
+                        dblJ2000 = ToJ2000(dblFix, blnValid)
                         If Not blnValid Then Exit Function
                         ' From here dblPHBodyObj holds an angle for the ring geometry, no longer
                         ' the phase angle. dblDistProduct was computed above with the true phase
                         ' angle, so that line must stay before this one.
-                        dblPHBodyObj = 28.075216 - 0.012998 * (dblJ2000 - 0.000004 * dblJ2000)
-                        dblRingNode = 169.50847 + 1.394681 * (dblJ2000 + 0.000412 * dblJ2000)
+                        dblPHBodyObj = 28.075216 - dblJ2000 * (0.012998 - 0.000004 * dblJ2000)
+                        dblRingNode = 169.50847 + dblJ2000 * (1.394681 + 0.000412 * dblJ2000)
                         dblRingTilt = asinD(sinD(dblPHBodyObj) * cosD(udtHBody.EclDecl) * sinD(udtHBody.EclLong - dblRingNode) - cosD(dblPHBodyObj) * sinD(udtHBody.EclDecl))
                         dblRingMajorAxis = 0.10426388888888889 / udtHBody.DistanceGeo * 149597870.0
                         dblRingMinorAxis = dblRingMajorAxis * sinD(Math.Abs(dblRingTilt))
