@@ -41,6 +41,7 @@ Partial Friend Class clsHBody
             ' strAngle can clear blnValid. The checks after each strAngle call stop the output
             ' there and return the text built so far.
             EclipticCoordinates = EclipticCoordinates & vbCrLf & strTexts(708 + intLanguage) & " " & strAngle(udtHBody.EclElong, blnValid, lngPrecision)
+            If blnValid = False Then Exit Function
         End If
         ' The topocentric values are added only while DistanceGeo is below 1e10; otherwise only
         ' the geocentric values are shown.
