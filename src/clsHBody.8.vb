@@ -172,6 +172,7 @@ clsError:
         'One on PreCision Level less
         If blnNoSet = False Then
             Call RiseSet(strHBody, lngDate, True, dblT, True, blnNoRise, blnNoSet, blnValid, 0, False, dblHeigth)
+            If blnValid = False Then Exit Function
             If blnNoSet Then
                 HBSet = HBSet & Chr(13) & Chr(10) & strTexts(758 + intLanguage) _
                     & frmMain.UnTranslateHBody(strHBody) & strTexts(760 + intLanguage) & Chr(13) & Chr(10) & strTexts(746 + intLanguage)
