@@ -72,7 +72,7 @@ Partial Friend Class clsHBody
             ' Topocentric distance uses half the precision.
             DistSize = DistSize & strTexts(680 + intLanguage) & " " & VB6.Format(bodyData.DistanceTopo, strFormat(CInt(lngPrecision / 2))) & " " & strTexts(676 + intLanguage) & vbCrLf
 			dmsconv.ToDMS(Math.Round(bodyData.ElongationTopo * 3600, lngPrecision) / 3600, dmsValue, True)
-            DistSize = DistSize & strTexts(682 + intLanguage) & " " & dmsValue.intDegreesHours & "°" & dmsValue.intMinutes & "'" & VB6.Format(dmsValue.dblSeconds, strFormat(lngPrecision))
+            DistSize = DistSize & strTexts(682 + intLanguage) & " " & dmsValue.intDegreesHours & "°" & dmsValue.intMinutes & "'" & VB6.Format(dmsValue.dblSeconds, strFormat(lngPrecision)) & """"
 			' Turns the illuminated fraction k into the phase angle using cos(angle) = 2k - 1. For
 			' example, 1 gives 0°, 0.5 gives 90° and 0 gives 180°.
 			dmsconv.ToDMS(Math.Round(acosD((bodyData.Phase - 0.5) * 2) * 3600, lngPrecision) / 3600, dmsValue, True)
