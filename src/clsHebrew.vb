@@ -67,7 +67,7 @@ Friend Class clsHebrew
                 Else
                     Return CShort(-1)
                 End If
-            ElseIf (intMonth + 3) Mod 12 < (udtHJD.intMonth + 3) Mod 12 Then
+            ElseIf (intMonth + 1) Mod 12 < (udtHJD.intMonth + 1) Mod 12 Then
                 Return CShort(1)
             Else
                 'HBA is in the same year as HJD, but may be earlier in the year
