@@ -34,7 +34,7 @@ Friend Class clsIslamic
         If udtDate.intMonth < 1 Or udtDate.intMonth > 12 Then 'udtDate.intMonth = 12 would work without the leap year test
             Err.Raise(vbObjectError + 1, "cIslamic.Islamic_fixed", "Invalid udtDate.intMonth: " & CStr(udtDate.intMonth))
         End If
-        If udtDate.intDateOfMonth < 1 Or udtDate.intDateOfMonth > 30 Then
+        If udtDate.intDateOfMonth < 1 Or udtDate.intDateOfMonth > 30 Or (udtDate.intDateOfMonth = 30 And udtDate.intMonth Mod 2 = 0 And Not (udtDate.intMonth = 12 And IslamicLeapYear(udtDate.intYear))) Then
             Err.Raise(vbObjectError + 1, "cIslamic.Islamic_fixed", "Invalid udtDate.intDateOfMonth: " & CStr(udtDate.intDateOfMonth))
         End If
         ' Months alternate 30 and 29 days; month 2 starts after 29*1 + Int(11/11) = 30 days. Int
