@@ -98,7 +98,7 @@ Partial Friend Class clsMoon
 			Err.Raise(vbObjectError + 1, "cMoon.BrightLimb", "Invalid dblAltitude: " & dblAltitude)
 		End If
 
-		dblAzimuth = udtDayMoon.AzTopo + RadOverDistance * sinD(dblAngle)
+		dblAzimuth = FracCirc(udtDayMoon.AzTopo + RadOverDistance * sinD(dblAngle))
 		If dblAzimuth >= 360 Or dblAzimuth <= 0 Then
 			Err.Raise(vbObjectError + 1, "cMoon.BrightLimb", "Invalid dblAzimuth: " & dblAzimuth)
 		End If
@@ -364,10 +364,10 @@ ErrorHandler:
 		dblARCV = udtMoon.AltGeo - udtSun.AltGeo
 		dblDAZ = udtSun.AzGeo - udtMoon.AzGeo
 		dblARCL = sinD(udtMoon.AltGeo) * sinD(udtSun.AltGeo) + cosD(udtMoon.AltGeo) * cosD(udtSun.AltGeo) * cosD(udtMoon.AzGeo - udtSun.AzGeo)
-		' Near 1 the arccosine loses precision, so a flat approximation from DAZ and the cosine is
+		' Near 1 the arccosine loses precision, so a flat approximation from DAZ and ARCV is
 		' used instead.
 		If dblARCL > 0.999995 Then 'Formula blows up at small dblDAZ
-			dblARCL = Math.Sqrt(Square(dblDAZ) * cosD((udtSun.AltGeo + udtMoon.AltGeo) / 2) + Square(dblARCL))
+			dblARCL = Math.Sqrt(Square(dblDAZ) * cosD((udtSun.AltGeo + udtMoon.AltGeo) / 2) + Square(dblARCV))
 		ElseIf dblARCL <= -1 Then
 			dblARCL = 180
 		Else
