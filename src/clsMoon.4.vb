@@ -228,9 +228,9 @@ Partial Friend Class clsMoon
                         blnCrescentVisible = False
                     Else
                         If dblPhase < 1 Then
-                            dblLag = dblPhase * 100
-                            ' dblLag is phase times 100 and is shown times 100 again, so phase
-                            ' 0.005 prints "P =50%". Only a lag at or below 0.0001 matches no
+                            dblLag = dblPhase
+                            ' dblLag is the phase and is shown times 100, so phase
+                            ' 0.005 prints "P = 0.5%". Only a lag at or below 0.0001 matches no
                             ' branch, and strPercent then keeps its last value, even across
                             ' months.
                             If dblLag >= 0.01 And dblLag <= 0.99 Then
