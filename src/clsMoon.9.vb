@@ -343,7 +343,7 @@ ErrorHandler:
                 End If
 
                 'Interpolate within these values to get an estimated magnitude for this arc.
-                dblTemp = dblW / 5 - intI
+                dblTemp = Math.Abs(dblW) / 5 - intI
                 ' For dblW = 12, dblTemp = 2.4 - 1 = 1.4.
                 dblInterp = Interp(dblXValues, dblTemp, 3, False)
 
