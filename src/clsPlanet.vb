@@ -315,6 +315,7 @@ HandleErr:
         Dim sh As Short = i2
         ' We now have all lines in array strLines
         FileOpen(2, "Output.txt", OpenMode.Output, OpenAccess.Write)
+        Try
         For i2 = 0 To sh - 1
 
             ' i2 * 24 is computed in Short, so the record count has to stay below 1366 to avoid
@@ -330,8 +331,10 @@ HandleErr:
                 Call frmTime.TimeFromString(strLines(lnStart + 16), _
                     strLines(lnStart + 8), shDays, blnValid)
             End If
+            If Not blnValid Then Continue For
             Call frmDate.DateFromString(strLines(lnStart + 7), _
                 blnValid)
+            If Not blnValid Then Continue For
             ' shDays from the time parse moves the date by whole days.
             dblDate = frmDate.EvaluateDate(udtDate, blnValid) + shDays
             Call frmTime.EvaluateTime(blnValid)
@@ -377,7 +380,9 @@ HandleErr:
                 End If
             End If
         Next
-        FileClose(2)
+        Finally
+            FileClose(2)
+        End Try
     End Sub
 
 End Class
