@@ -221,8 +221,9 @@ Public Class clsReadResource
         Dim intNewLines As Integer = 0
         Dim intPointer As Integer = 0
 
-        Do While intNewLines < intLineNo
-            Do While strText(intPointer) = vbNewLine And intPointer < Len(strText) - 1
+        Do While intNewLines < intLineNo And intPointer < Len(strText) - 1
+            Dim intLinesBefore As Integer = intNewLines
+            Do While strText(intPointer) = ControlChars.Lf And intPointer < Len(strText) - 1
                 intPointer += 1
             Loop
             If Len(strText) - 1 > intPointer Then
@@ -232,14 +233,21 @@ Public Class clsReadResource
                     If Not (Len(strText) - 1 > intPointer + 1) Then GoTo Increment
                     blnCancel = strText(intPointer + 1) <> "'"
                     If blnCancel Then
-                        Do While strText(intPointer) <> vbNewLine And intPointer < Len(strText) - 1
+                        Do While strText(intPointer) <> ControlChars.Lf And intPointer < Len(strText) - 1
                             intPointer += 1
                         Loop
-                        If strText(intPointer) = vbNewLine Then intNewLines += 1 : intPointer += 1
+                        If strText(intPointer) = ControlChars.Lf Then intNewLines += 1 : intPointer += 1
                     End If
                 End If
             End If
 Increment:
+            If intNewLines = intLinesBefore Then
+                Do While strText(intPointer) <> ControlChars.Lf And intPointer < Len(strText) - 1
+                    intPointer += 1
+                Loop
+                If strText(intPointer) = ControlChars.Lf Then intNewLines += 1
+                intPointer += 1
+            End If
         Loop
         Return ""
     End Function
@@ -254,7 +262,7 @@ Increment:
 
         'Assigning the starting values
         intStartChr = 0
-        intChr = 0
+        If Len(strLine) > 0 Then intChr = -1 Else intChr = 0
         intEntries = 0
         ReDim strEntries(0)
         j = 0
@@ -263,21 +271,20 @@ Increment:
         Do While intChr < Len(strLine)
             ' A chrNotControl and the character after it are stepped over together, so an escaped
             ' divider never splits. "a_,b" stays one entry and later becomes "a,b".
-            If strLine(intChr) = chrNonControl Then
+            If intChr >= 0 AndAlso strLine(intChr) = chrNonControl Then
                 If Len(strLine) > intChr + 2 Then intChr += 2 Else intChr = Len(strLine)
             Else
                 intChr += 1
             End If
-            ' Only the character reached after a step is tested as a divider. Index 0 and the
-            ' character right after a divider are therefore kept as text, so ",b" stays whole and
-            ' "a,,b" gives "a" and ",b".
+            ' Only the character reached after a step is tested as a divider. Stepping starts
+            ' before index 0 and at each divider, so ",b" gives "" and "b" and
+            ' "a,,b" gives "a", "" and "b".
             If intChr < Len(strLine) Then
                 If strLine(intChr) = chrDivider Then
                     intEntries += 1
                     ReDim Preserve strEntries(intEntries)
                     strEntries(intEntries - 1) = Mid(strLine, intStartChr + 1, intChr - intStartChr)
                     intStartChr = intChr + 1
-                    intChr += 1
                 End If
             Else
                 ' Reaching the end closes the last entry. An empty line gives intEntries = 0 and
@@ -332,7 +339,7 @@ Increment:
             If strLine(i) = chrNonControl Then
                 If NextCharacter(strLine, i) = chrNonControl Then
                     strLine = Microsoft.VisualBasic.Left(strLine, i) & Microsoft.VisualBasic.Right(strLine, Len(strLine) - i - 1)
-                    i += 2 'Not increasing intChr by 2 leads to neglecting the second chrNonControl of vbNonControl & vbNonControl
+                    i += 1 'Increasing i by 1 steps over the kept chrNonControl of vbNonControl & vbNonControl
                 Else
                     strLine = Microsoft.VisualBasic.Left(strLine, i) & Microsoft.VisualBasic.Right(strLine, Len(strLine) - i - 1)
                     i += 1
