@@ -264,8 +264,6 @@ ErrorHandler:
         ' Sky brightness in nL at one point for mode 0, 1 or 2; any other mode returns 0 with
         ' blnValid still True. Geometry and optical depths are cached in Main.udtBSky between
         ' calls.
-        Static HMoonK As Double
-        Static HSunK As Double
         Dim objHBody As New clsHBody
         Dim locMoon, locSun As Main.HBody
         Dim blnNewCalculation As Boolean
@@ -406,13 +404,13 @@ ErrorHandler:
                 dblBMoonSky = Main.udtBSky.dblRhoM * 10 ^ (-0.4 * (Main.udtBSky.dblMoonMag + 16.57 + dblBSkyDiff * Main.udtBSky.dblXM)) * (1 - 10 ^ (-0.4 * dblBSkyDiff * Main.udtBSky.dblX))
 
                 'Get twilight sky component.
-                dblBSun = 10 ^ (Main.udtBSky.dblRhoS / 90 - 1.1)
+                dblBSun = 10 ^ (Main.udtBSky.dblRhoS2 / 90 - 1.1)
                 ' The twilight angle factor is never below 1.
                 If dblBSun < 1 Then dblBSun = 1
                 dblBSun = dblBSun * 10 ^ (8.45 + 0.4 * Main.udtBSky.dblSunAlt) * (1 - 10 ^ (-0.4 * dblBSkyDiff * Main.udtBSky.dblX))
 
                 'Get day sky component.
-                dblBSkySZ = 11700 * Main.udtBSky.dblRhoS * 10 ^ (-0.4 * dblBSkyDiff * HSunK) * (1 - 10 ^ (-0.4 * dblBSkyDiff * Main.udtBSky.dblX))
+                dblBSkySZ = 11700 * Main.udtBSky.dblRhoS * 10 ^ (-0.4 * dblBSkyDiff * Main.udtBSky.dblXS) * (1 - 10 ^ (-0.4 * dblBSkyDiff * Main.udtBSky.dblX))
 
                 '-----------------------------------
                 If dblBSun < dblBSkySZ Then
@@ -457,14 +455,14 @@ ErrorHandler:
                 End If
 
                 'Moonlight component, with a scattered part.
-                dblXMoonBase = 10 ^ (-0.4 * dblBSkyDiff / HMoonK)
+                dblXMoonBase = 10 ^ (-0.4 * dblBSkyDiff * Main.udtBSky.dblXM)
                 dblBMoonSky = 10 ^ (-0.4 * (Main.udtBSky.dblMoonMag + 11.05 + 43.27)) * (1 - 10 ^ (-0.4 * dblBSkyDiff * Main.udtBSky.dblX)) * (Main.udtBSky.dblRhoM * dblXMoonBase + 440000 * (1 - dblXMoonBase))
 
                 'Get twilight sky component.
-                dblBSun = 10 ^ (-0.4 * (16.810000000000002 - Main.udtBSky.dblSunAlt - Main.udtBSky.dblZ / 360 / dblBSkyDiff)) * 100 / Main.udtBSky.dblRhoS * (1 - 10 ^ (-0.4 * dblBSkyDiff))
+                dblBSun = 10 ^ (-0.4 * (16.810000000000002 - Main.udtBSky.dblSunAlt - Main.udtBSky.dblZ / 360 / dblBSkyDiff)) * 100 / Main.udtBSky.dblRhoS2 * (1 - 10 ^ (-0.4 * dblBSkyDiff))
 
                 'Get day sky component.
-                dblXSunBase = 10 ^ (-0.4 * dblBSkyDiff / HSunK)
+                dblXSunBase = 10 ^ (-0.4 * dblBSkyDiff * Main.udtBSky.dblXS)
                 dblBSkySZ = 9.289663867799286E-12 * (1 - 10 ^ (-0.4 * dblBSkyDiff * Main.udtBSky.dblX)) * (Main.udtBSky.dblRhoS * dblXSunBase + 440000 * (1 - dblXSunBase))
 
                 'Smooth Twilight.
