@@ -62,9 +62,9 @@ Friend Class frmAnalyze
         OutFile.writeLine(strTexts(620 + intLanguage))
         ' The table starts from the date held in dblDate.
         intDate = frmDate.ToLngDate(dblDate, blnOK)
-        If Not blnOK Then Exit Sub
+        If Not blnOK Then OutFile.close() : Exit Sub
         hebrew.fixed_hebrew(intDate, udtInputDate, blnOK)
-        If Not blnOK Then Exit Sub
+        If Not blnOK Then OutFile.close() : Exit Sub
         ' Near the turn from month 6 to month 7, the nearest new moon decides which year's table
         ' is meant. Every path starts the table from day 28 of month 6.
         If (udtInputDate.intDateOfMonth = 29 And udtInputDate.intMonth = 6) Or (udtInputDate.intDateOfMonth < 4 And udtInputDate.intMonth = 7) Then
@@ -143,12 +143,13 @@ Friend Class frmAnalyze
                 OutFile.writeLine(strOutput(1) & ", " & strOutput(2) & ", " & strOutput(3) & ", " & strOutput(4) & ", " & strOutput(5) & ", " & strOutput(6) & ", " & strOutput(7) & ", " & strOutput(8) & ", " & strOutput(9) & ", " & strOutput(10))
             Loop
         Next intI
-        If blnOK Then OutFile.close()
+        OutFile.close()
         Exit Sub
 
 ErrTrap:
         ' Only this error number is shown to the user and ends the sub. Any other error is logged
         ' and raised again to the caller.
+        If Not OutFile Is Nothing Then OutFile.close()
         If Err.Number = -2147221503 Then
             MsgBox("Error in " & Err.Source & ", " & Err.Description)
             blnOK = False
