@@ -163,6 +163,7 @@ ErrHandler:
                 Me.Close()
             End If
         Else
+            blnCancelled = True
             Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
             Me.Close()
         End If
@@ -618,7 +619,7 @@ ErrHandler:
             WriteDateTime = strDate
             strOldDate = strDate
             If udtDate.enmDateType >= DateType.gregorian Then
-                WriteDateTime = WriteDateTime & " " & frmTime.WriteTime(udtTime, intPrec, Not blnSuppressLocalGregorian, True)
+                WriteDateTime = WriteDateTime & " " & frmTime.WriteTime(udtTime, intPrec, blnValid, Not blnSuppressLocalGregorian Or udtTime.enmTimeType <> TimeType.localt)
             End If
         Else
             WriteDateTime = frmTime.WriteTime(udtTime, intPrec, blnValid, Not blnSuppressLocalGregorian Or udtTime.enmTimeType <> TimeType.localt)
