@@ -23,6 +23,7 @@ Partial Friend Class frmLocation
         Dim intNeighborhood As Short
         Dim i As Integer
         Dim j As Short
+        Dim strOldCountry As String = ""
         Dim udtTemp() As TimeZone
         Dim udtDMS As New clsDMS
 
@@ -142,6 +143,9 @@ Partial Friend Class frmLocation
                 udtDMS.ToDMS(udtThisLocation.dblLatitude, udtThisLocation.udtLatitude, True)
                 udtDMS.ToDMS(udtThisLocation.dblLongitude, udtThisLocation.udtLongitude, True)
 
+                'keep the previous country name
+                If udtThisLocation.strCountryState IsNot Nothing AndAlso udtThisLocation.strCountryState.Length > 0 Then strOldCountry = udtThisLocation.strCountryState(0)
+
                 'read in the Location names
                 ReDim udtThisLocation.strNeighborhood(1)
                 ReDim udtThisLocation.strTownCity(1)
@@ -152,7 +156,7 @@ Partial Friend Class frmLocation
                     udtThisLocation.strCountryState(i) = udtLocationData.udtCountryState(intC).strCountryState(i)
 
                     'read in the time zone
-                    If i = 0 And (udtThisLocation.strCountryState(i) <> strCountry(i) Or blnForceTZLoad) Then
+                    If i = 0 And (udtThisLocation.strCountryState(i) <> strOldCountry Or blnForceTZLoad) Then
 
                         ' The history count comes from the country/state, so every city in it
                         ' shares one history.
@@ -197,18 +201,18 @@ Partial Friend Class frmLocation
 
         ' These checks run on both the coordinate and the name path.
         If udtThisLocation.dblHeight < -1000 Or udtThisLocation.dblHeight > 100000# Then
-            Err.Raise(-2147221503, "frmLocation.GetPositionFromName", "Output height out of range: " & udtLocation.dblHeight)
+            Err.Raise(-2147221503, "frmLocation.GetPositionFromName", "Output height out of range: " & udtThisLocation.dblHeight)
         End If
         If udtThisLocation.dblLatitude < -90 Or udtThisLocation.dblLatitude > 90 Then
-            Err.Raise(-2147221503, "frmLocation.GetPositionFromName", "Output latitude out of range: " & udtLocation.dblLatitude)
+            Err.Raise(-2147221503, "frmLocation.GetPositionFromName", "Output latitude out of range: " & udtThisLocation.dblLatitude)
         End If
         If udtThisLocation.dblLongitude < -180 Or udtThisLocation.dblLongitude > 180 Then
-            Err.Raise(-2147221503, "frmLocation.GetPositionFromName", "Output longitude out of range: " & udtLocation.dblLongitude)
+            Err.Raise(-2147221503, "frmLocation.GetPositionFromName", "Output longitude out of range: " & udtThisLocation.dblLongitude)
         End If
         ' The Location's own offset must lie within ±14 hours, the same limit used for each
         ' history entry.
         If udtThisLocation.dblTZ < -14 Or udtThisLocation.dblTZ > 14 Then
-            Err.Raise(-2147221503, "frmLocation.GetPositionFromName", "Output time zone out of range: " & udtLocation.dblTZ)
+            Err.Raise(-2147221503, "frmLocation.GetPositionFromName", "Output time zone out of range: " & udtThisLocation.dblTZ)
         End If
 
         ' This runs for coordinate input too, using whatever history the Location already holds.
@@ -255,7 +259,7 @@ ErrorHandler: 'error handling
 
         'check the time zone history
         If intNTZ < 1S Or intNTZ > 32766S Then
-            Err.Raise(-2147221503, strSubroutine, "Number of time zone histories out of range: " & udtMyLocation.intNTZ)
+            Err.Raise(-2147221503, strSubroutine, "Number of time zone histories out of range: " & intNTZ)
         End If
         ' Every entry is checked, even after an earlier one fails, so one call can show several
         ' messages.
