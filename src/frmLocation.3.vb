@@ -104,6 +104,7 @@ Partial Class frmLocation
 
         If blnValid = False Then
             MsgBox(strTexts(306 + intLanguage))
+            Exit Sub
         End If
 
         'get next tz changes
