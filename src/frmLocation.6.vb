@@ -660,11 +660,15 @@ Partial Friend Class frmLocation
         ' The values compared here must stay identical to the ones assigned below. Otherwise the
         ' dialog would open for an unchanged form, or be skipped for a changed one. The names are
         ' checked at index 0 of each name array, while the reset below picks names by intLanguage.
+        Try
         If CShort(txtLatDeg.Text) = 31 And CShort(txtLatMin.Text) = 46 And CDbl(txtLatSec.Text) = 33.6 And optNorth.Checked = True And CShort(txtLongDeg.Text) = 35 And CShort(txtLongMin.Text) = 14 And CDbl(txtLongSec.Text) = 2.4 And optEast.Checked = True And CShort(txtTZH.Text) = 2 And CShort(txtTZM.Text) = 0 And optAhead.Checked = True And txtLat.Text = 31.776 And txtLong.Text = 35.234 And txtTZ.Text = 2 And txtHeight.Text = 728 And optAuto.Checked = True And optDST.Checked = True _
             And blnNameValid = True And udtLocationData.udtCountryState(cboCountry.SelectedIndex).strCountryState(0) = "Israel" And udtLocationData.udtCountryState(cboCountry.SelectedIndex).udtCity(cboCity.SelectedIndex).strCity(0) = "Jerusalem" And udtLocationData.udtCountryState(cboCountry.SelectedIndex).udtCity(cboCity.SelectedIndex).udtNeighborhood(cboNeighborhood.SelectedIndex).strNeighborhood(0) = "Temple Mount" Then
             'Nothing has changed from Israel default, exit
             Exit Sub
         End If
+        Catch ex As InvalidCastException
+            ' A box that does not hold a number differs from the default, so the user is asked.
+        End Try
 
         'Check with user
         strMsgBox = strTexts(20 + intLanguage)
