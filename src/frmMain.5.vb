@@ -81,7 +81,7 @@ Partial Friend Class frmMain
                 ' Each advance is bounds-checked before the next field is read, so a short list
                 ' raises instead of reading past strText.
                 If intIN >= NFFLength Then
-                    Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: ", intIN - 1)
+                    Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: " & (intIN - 1))
                 End If
 
             End If
@@ -119,7 +119,7 @@ Partial Friend Class frmMain
 
             intIN = intIN + 1
             If intIN >= NFFLength Then
-                Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: ", intIN - 1)
+                Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: " & (intIN - 1))
             End If
 
         Next
@@ -145,9 +145,12 @@ Partial Friend Class frmMain
                         End If
                     Next jj
                 End If
-                ' The index advances here without a bounds check. The check before the validity
-                ' flag is read comes after the name lookup.
+                ' The index advances here and is bounds-checked before the name lookup, so a short
+                ' list raises instead of reading past strText.
                 intIN = intIN + 1
+                If intIN >= NFFLength Then
+                    Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: " & (intIN - 1))
+                End If
                 If udtLocation.strNeighborhood(i) = _
                   udtLocationData.udtCountryState(IOuter).udtCity(ii).udtNeighborhood(jj).strNeighborhood(i) Then
                     'Found the inner index for the current IOuter, ii combination
@@ -170,7 +173,7 @@ Partial Friend Class frmMain
         End If
 
         If intIN >= NFFLength Then
-            Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: ", intIN - 1)
+            Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: " & (intIN - 1))
         End If
 
         If GetValue(strText(intIN), "Boolean", 0, 0, True, True) = False Then
@@ -182,7 +185,7 @@ Partial Friend Class frmMain
         End If 'Final result, a legal place name/location
         intIN = intIN + 1
         If intIN >= NFFLength Then
-            Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: ", intIN - 1)
+            Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: " & (intIN - 1))
         End If
 
         If GetValue(strText(intIN), "Double", -90.0#, 90.0#, True, True) = False Then
@@ -205,7 +208,7 @@ Partial Friend Class frmMain
 
         intIN = intIN + 1
         If intIN >= NFFLength Then
-            Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: ", intIN - 1)
+            Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: " & (intIN - 1))
         End If
 
         If GetValue(strText(intIN), "Double", -180.0#, 180.0#, True, True) = False Then
@@ -227,7 +230,7 @@ Partial Friend Class frmMain
 
         intIN = intIN + 1
         If intIN >= NFFLength Then
-            Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: ", intIN - 1)
+            Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: " & (intIN - 1))
         End If
 
         ' Height is accepted from -1000 to 100000 meters and is always taken from the file,
@@ -240,7 +243,7 @@ Partial Friend Class frmMain
         End If 'Final result, udtlocation.dblheight, expressly supplied measured in meters
         intIN = intIN + 1
         If intIN >= NFFLength Then
-            Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: ", intIN - 1)
+            Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: " & (intIN - 1))
         End If
 
         ' The time zone must lie within -14 to 14 hours. It is split into hours, minutes and sign,
@@ -260,7 +263,7 @@ Partial Friend Class frmMain
         End If 'Implicit final result, udtlocation.dblTZ or considered a read only variable
         intIN = intIN + 1
         If intIN >= NFFLength Then
-            Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: ", intIN - 1)
+            Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: " & (intIN - 1))
         End If
 
         If GetValue(strText(intIN), "Boolean", 0, 0, True, True) = False Then
@@ -274,7 +277,7 @@ Partial Friend Class frmMain
 
         intIN = intIN + 1
         If intIN >= NFFLength Then
-            Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: ", intIN - 1)
+            Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: " & (intIN - 1))
         End If
 
         If GetValue(strText(intIN), "Boolean", 0, 0, True, True) = False Then
@@ -286,7 +289,7 @@ Partial Friend Class frmMain
 
         intIN = intIN + 1
         If intIN >= NFFLength Then
-            Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: ", intIN - 1)
+            Err.Raise(vbObjectError + 1, "GetLastLocation", "Error in last location file: File truncated at entry: " & (intIN - 1))
         End If
 
         If GetValue(strText(intIN), "Boolean", 0, 0, True, True) = False Then
@@ -354,7 +357,7 @@ errhandler:
         ran1(gidum, True) 'seeds the generator that cmdRand draws from
 
         Dim blnErrCode As Boolean
-        Dim sngTZ As Short
+        Dim sngTZ As Single
 
         frmCriterion.SetDefaults()
         ' Criterion names come in language pairs at 866 + 2 * type + intLanguage, e.g. type 1 in
@@ -432,7 +435,7 @@ errhandler:
           Err.Raise(vbObjectError + 1, "Form_Load", "Problem converting system time." & vbCrLf & "Sorry cannot continue")
 
         ' Removes the zone offset as a fraction of a day, e.g. sngTZ = 3 removes 0.125 day. sngTZ
-        ' is a Short, so only whole hours are applied.
+        ' is a Single, so half-hour zones are applied in full.
         udtDate.dblDayNumber = udtDate.dblDayNumber - sngTZ / 24 'important for detecting a daily date rollver later
 
         ToDateTime(udtDate.dblDayNumber, udtDate, DateType.gregorian, udtTime, TimeType.localt, blnErrCode)
