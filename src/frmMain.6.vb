@@ -240,11 +240,12 @@ Partial Class frmMain
                     End If
                     udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblDailyRange = CDbl(strLocationData(lngi))
                     'Ensure that the halfdaily range have a magnitude equal to or less than dblTemp
+                    dblTemp = udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblMean - udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblDailyRange / 2 - -162
                     If Math.Abs(70 - udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblMean - udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblDailyRange / 2) < dblTemp Then
                         ' dblTemp is narrowed by the room left above the mean plus half the daily
-                        ' range. The lower distance is not recomputed here. For example, a mean of
-                        ' 20 and a daily range of 40 give |70 - 20 - 20| = 30, which is under 50,
-                        ' so the annual range must lie within -60..60.
+                        ' range. The lower distance is recomputed first. For example, a mean of
+                        ' 20 and a daily range of 40 give |70 - 20 - 20| = 30, which is under
+                        ' 20 - 20 + 162 = 162, so the annual range must lie within -60..60.
                         dblTemp = Math.Abs(70 - udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblMean - udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblDailyRange / 2)
                     End If
 
