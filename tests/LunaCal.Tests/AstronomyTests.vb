@@ -30,6 +30,16 @@ Public Class AstronomyTests
     End Sub
 
     <Fact>
+    Public Sub RefractionAtTenDegreesInTheColdIsFiveAndAHalfMinutes()
+        ' About 5.4' at 10 C, so near 5.6' at 0 C and 1013.25 hPa.
+        Dim udtWeather As Main.WeatherNow
+        udtWeather.dblPressure = 1013.25
+        Dim blnRefrValid, blnValid As Boolean
+        Assert.InRange(New clsHBody().Refract(10, True, udtWeather, blnRefrValid, blnValid) * 60, 5.5, 5.7)
+        Assert.True(blnValid)
+    End Sub
+
+    <Fact>
     Public Sub SunApparentPosition()
         Dim udtSun As Main.HBody
         Dim blnValid As Boolean

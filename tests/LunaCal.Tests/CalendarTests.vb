@@ -18,6 +18,10 @@ Public Class CalendarTests
         Dim lngFix As Integer = objGreg.gregorian_fixed(NewDate(Main.DateType.gregorian, 2000, 1, 1), blnValid)
         Assert.True(blnValid)
         Assert.Equal(730120, lngFix)
+        ' The same numbers in BCE are year -1999, not the CE date just converted.
+        Dim udtBCE As Main.MyDate = NewDate(Main.DateType.gregorian, 2000, 1, 1)
+        udtBCE.blnCE = False
+        Assert.Equal(-730484, objGreg.gregorian_fixed(udtBCE, blnValid))
         Dim udtOut As Main.MyDate
         objGreg.fixed_gregorian(739162, udtOut, blnValid)
         Assert.Equal({2024S, 10S, 3S}, {udtOut.intYear, udtOut.intMonth, udtOut.intDateOfMonth})

@@ -290,6 +290,12 @@ Public Class DialogTests
         Dim intHour As Short = Main.udtTime.udtDms.intDegreesHours
         Dim enmBasis As Main.WeatherBasis = Main.udtWeather.udtBasis
         Dim lngMode As Integer = Main.lngMoonCalcMode
+        Dim enmDateType As Main.DateType = Main.udtDate.enmDateType
+        ' Only the calendar changes, so Cancel closes without asking.
+        Modal(window.cmdChangeDate, Sub(box)
+                                        DirectCast(box, frmDate).cboType.SelectedIndex = If(enmDateType = Main.DateType.gregorian, Main.DateType.julian, Main.DateType.gregorian)
+                                        DirectCast(box, frmDate).cmdCancel.PerformClick()
+                                    End Sub)
         Modal(window.cmdChangeTime, Sub(box)
                                         DirectCast(box, frmTime).txtHours.Text = CStr((intHour + 1) Mod 24)
                                         DirectCast(box, frmTime).cmdCancel.PerformClick()
@@ -307,6 +313,7 @@ Public Class DialogTests
                                      DirectCast(box, frmOptions).OptG1.Checked = lngMode = 0
                                      DirectCast(box, frmOptions).cmdCancel.PerformClick()
                                  End Sub)
+        Assert.Equal(enmDateType, Main.udtDate.enmDateType)
         Assert.Equal(intHour, Main.udtTime.udtDms.intDegreesHours)
         Assert.Equal(enmBasis, Main.udtWeather.udtBasis)
         Assert.Equal(udtObserver.blnOverall, Main.udtObserver.blnOverall)
