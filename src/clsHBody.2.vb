@@ -229,13 +229,13 @@ Partial Class clsHBody
                         ' Reduces the angle into [0, 360) before converting it to radians, so
                         ' large multiples of the arguments keep their precision in Math.Sin and
                         ' Math.Cos.
-                        dblArg = (dblDST - 360.0# * Int(dblDST / 360.0#)) / 57.2957795130823
+                        dblArg = (dblDST - 360.0# * Int(dblDST / 360.0#)) / RADCON
 
                         udtHBody.EclLong += lngMoonLR(4, intI) * dblSinAR(Math.Abs(lngMoonLR(1, intI))) * Math.Sin(dblArg)
                         udtHBody.DistanceGeo += lngMoonLR(5, intI) * dblSinAR(Math.Abs(lngMoonLR(1, intI))) * Math.Cos(dblArg)
 
                         dblDST = dblE * lngMoonB(0, intI) + dblM * lngMoonB(1, intI) + dblM1 * lngMoonB(2, intI) + dblF * lngMoonB(3, intI)
-                        dblArg = (dblDST - 360.0# * Int(dblDST / 360.0#)) / 57.2957795130823
+                        dblArg = (dblDST - 360.0# * Int(dblDST / 360.0#)) / RADCON
 
                         udtHBody.EclDecl = udtHBody.EclDecl + lngMoonB(4, intI) * dblSinAR(Math.Abs(lngMoonB(1, intI))) * Math.Sin(dblArg)
                     Next

@@ -243,8 +243,8 @@ L_ErrorHandler:
                     If dblFracVisible < 0.00000001 Then dblFracVisible = 0.00000001
                 ElseIf dblOverlap > 0 Then
                     ' Partial eclipse: area of the overlapping segments of the two disks
-                    dblArcSun = 2 * acosD((Square(udtHBody.Radius) + Square(udtMoon.ElongationTopo) - Square(udtMoon.Radius)) / 2 / udtHBody.Radius / udtMoon.ElongationTopo) / 57.2957795130823
-                    dblArcMoon = 2 * acosD((Square(udtMoon.Radius) + Square(udtMoon.ElongationTopo) - Square(udtHBody.Radius)) / 2 / udtMoon.Radius / udtMoon.ElongationTopo) / 57.2957795130823
+                    dblArcSun = 2 * acosD((Square(udtHBody.Radius) + Square(udtMoon.ElongationTopo) - Square(udtMoon.Radius)) / 2 / udtHBody.Radius / udtMoon.ElongationTopo) / RADCON
+                    dblArcMoon = 2 * acosD((Square(udtMoon.Radius) + Square(udtMoon.ElongationTopo) - Square(udtHBody.Radius)) / 2 / udtMoon.Radius / udtMoon.ElongationTopo) / RADCON
                     dblFracVisible = 1 - (Square(udtHBody.Radius) * (dblArcSun - Math.Sin(dblArcSun)) + Square(udtMoon.Radius) * (dblArcMoon - Math.Sin(dblArcMoon))) / Square(udtHBody.Radius) / 2 / PI
                     If dblFracVisible < 0.00000001 Then dblFracVisible = 0.00000001
                 Else

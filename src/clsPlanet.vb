@@ -215,9 +215,9 @@ HandleErr:
             Next
         Next
 
-        ' The sums are scaled by 1e8. Dividing gives radians, and 57.2957795130823 converts
+        ' The sums are scaled by 1e8. Dividing gives radians, and RADCON converts
         ' radians to degrees. dblL must come out in [0, 360) or the check below raises.
-        dblL = FracCirc((dblL / 100000000.0#) * 57.2957795130823)
+        dblL = FracCirc((dblL / 100000000.0#) * RADCON)
 
         dblB = 0.0#
 
@@ -230,7 +230,7 @@ HandleErr:
             Next
         Next
 
-        dblB = FracCirc((dblB / 100000000.0#) * 57.2957795130823)
+        dblB = FracCirc((dblB / 100000000.0#) * RADCON)
         ' This maps latitude onto a signed range, so 359° becomes -1°.
         If dblB >= 180 Then
             dblB = dblB - 360

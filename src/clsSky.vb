@@ -208,7 +208,7 @@ ErrorHandler:
                 dblKR = 0.1066 * Math.Exp(-udtLocation.dblHeight / 8200) / Square(Square(dblLambda / 0.55))
 
                 'Midlatitude.  KOz in cm atm..
-                dblKOz = 0.010333 * (3 + 0.4 * (udtLocation.dblLatitude / 57.2957795130823 * cosD(dblRA) - cosD(3 * udtLocation.dblLatitude)))
+                dblKOz = 0.010333 * (3 + 0.4 * (udtLocation.dblLatitude / RADCON * cosD(dblRA) - cosD(3 * udtLocation.dblLatitude)))
                 'Hunt1981.
                 dblKA = 0.12 * Math.Exp(-udtLocation.dblHeight / 1500) * ((1 - 0.32 / Math.Log(udtWeatherNow.dblHumidity / 100)) ^ 1.3333) * (1 + 0.33 * sinD(dblRA) * Math.Sign(udtLocation.dblLatitude)) / ((dblLambda / 0.55) ^ 1.33)
 
@@ -227,7 +227,7 @@ ErrorHandler:
                 'KR from MORTIF.
                 dblKR = 0.1066 * Math.Exp(-udtLocation.dblHeight / 8200)
                 'Midlatitude.
-                dblKOz = 0.010333 * (3 + 0.4 * (udtLocation.dblLatitude / 57.2957795130823 * cosD(dblRA) - cosD(3 * udtLocation.dblLatitude)))
+                dblKOz = 0.010333 * (3 + 0.4 * (udtLocation.dblLatitude / RADCON * cosD(dblRA) - cosD(3 * udtLocation.dblLatitude)))
                 'Hunt1981.
                 dblKA = 0.1 * Math.Exp(-udtLocation.dblHeight / 1500) * (1 - 0.32 / Math.Log(udtWeatherNow.dblHumidity / 100)) ^ 1.33 * (1 + 0.33 * sinD(dblRA) * Math.Sign(udtLocation.dblLatitude))
 
