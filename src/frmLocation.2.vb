@@ -46,7 +46,7 @@ Partial Friend Class frmLocation
 
             ' A non-numeric height, such as an empty string, means sea level (0).
             If IsNumeric(strNeighborhood) Then
-                If CDbl(strNeighborhood) < -1000 Or CDbl(strNeighborhood) > 100000 Then
+                If CDbl(strNeighborhood) < HeightMin Or CDbl(strNeighborhood) > HeightMax Then
                     Err.Raise(-2147221503, "frmLocation.GetPositionFromName", "Height above sea level out of range: " & strNeighborhood)
                 End If
                 udtThisLocation.dblHeight = CDbl(strNeighborhood)
@@ -200,7 +200,7 @@ Partial Friend Class frmLocation
         End If
 
         ' These checks run on both the coordinate and the name path.
-        If udtThisLocation.dblHeight < -1000 Or udtThisLocation.dblHeight > 100000# Then
+        If udtThisLocation.dblHeight < HeightMin Or udtThisLocation.dblHeight > HeightMax Then
             Err.Raise(-2147221503, "frmLocation.GetPositionFromName", "Output height out of range: " & udtThisLocation.dblHeight)
         End If
         If udtThisLocation.dblLatitude < -90 Or udtThisLocation.dblLatitude > 90 Then

@@ -31,7 +31,7 @@ Partial Friend Class frmLocation
         Else
             ' Height must lie between -1000 and 100000. The limits are inserted into the message
             ' so the text and the check stay in step.
-            If CDbl(txtHeight.Text) < -1000 Or CDbl(txtHeight.Text) > 100000 Then
+            If CDbl(txtHeight.Text) < HeightMin Or CDbl(txtHeight.Text) > HeightMax Then
                 strError = strError & vbNewLine & Main.strTexts(312 + Main.intLanguage) & " " & -1000 & " " & Main.strTexts(314 + Main.intLanguage) & " " & 100000 & "."
                 blnBad = True
             End If

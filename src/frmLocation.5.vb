@@ -440,7 +440,7 @@ Partial Friend Class frmLocation
 		End If
 		
 		' Height is accepted from -1000 through 100000, in the unit given by text 380.
-		If (udtThisLocation.dblHeight < -1000) Or (udtThisLocation.dblHeight > 100000) Then
+		If (udtThisLocation.dblHeight < HeightMin) Or (udtThisLocation.dblHeight > HeightMax) Then
 			Err.Raise(vbObjectError + 1000, "frmLocation.WriteLocation", "udtLocation.dblHeight out of range: " & udtThisLocation.dblHeight)
 		End If
 		strLocation = strLocation & vbCrLf & strTexts(378 + intLanguage) & " " & CStr(udtThisLocation.dblHeight) & strTexts(380 + intLanguage) & ", "

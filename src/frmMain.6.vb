@@ -206,7 +206,7 @@ Partial Class frmMain
                     'Get Height above sea level
                     lngi = lngi + 1
                     If Not (lngi < intNEntries) Then Err.Raise(vbObjectError + 1, "GetLocationData", "Error in location file: File truncated at entry: " & CStr(lngi - 1))
-                    If Not (GetValue(strLocationData(lngi), "Double", -1000, 100000, True, True)) Then
+                    If Not (GetValue(strLocationData(lngi), "Double", HeightMin, HeightMax, True, True)) Then
                         Err.Raise(vbObjectError + 11, "GetLocationData", "Error in location file: Invalid Height above sea-level for " & udtLocationData.udtCountryState(intCountryState).strCountryState(0) & ", " & udtLocationData.udtCountryState(intCountryState).udtCity(intCity).strCity(0) & ", " & udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).strNeighborhood(0) & ".")
                     End If
                     udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtPosition.dblHeight = CDbl(strLocationData(lngi))
@@ -216,17 +216,17 @@ Partial Class frmMain
                     If Not (lngi < intNEntries) Then Err.Raise(vbObjectError + 1, "GetLocationData", "Error in location file: File truncated at entry: " & CStr(lngi - 1))
                     ' Mean temperature must lie within -162..70. The same two bounds set dblTemp
                     ' below.
-                    If Not (GetValue(strLocationData(lngi), "Double", -162, 70, True, True)) Then
+                    If Not (GetValue(strLocationData(lngi), "Double", TMin, TMax, True, True)) Then
                         Err.Raise(vbObjectError + 12, "GetLocationData", "Error in location file: Invalid Mean Temperature for " & udtLocationData.udtCountryState(intCountryState).strCountryState(0) & ", " & udtLocationData.udtCountryState(intCountryState).udtCity(intCity).strCity(0) & ", " & udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).strNeighborhood(0) & ".")
                     End If
                     udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblMean = CDbl(strLocationData(lngi))
                     'The magnitude of the Temperature range cannot be greater than the distance to the minimum temperature
-                    dblTemp = udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblMean - -162
+                    dblTemp = udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblMean - TMin
                     ' dblTemp ends up as the distance from the mean to the nearer of the bounds
                     ' -162 and 70, so a range centred on the mean stays inside them. For example,
                     ' a mean of 20 is 182 above -162 and 50 below 70, so dblTemp is 50.
-                    If Math.Abs(70 - udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblMean) < dblTemp Then
-                        dblTemp = Math.Abs(70 - udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblMean)
+                    If Math.Abs(TMax - udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblMean) < dblTemp Then
+                        dblTemp = Math.Abs(TMax - udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblMean)
                     End If
 
                     'Get Daily Temperature range
@@ -240,13 +240,13 @@ Partial Class frmMain
                     End If
                     udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblDailyRange = CDbl(strLocationData(lngi))
                     'Ensure that the halfdaily range have a magnitude equal to or less than dblTemp
-                    dblTemp = udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblMean - udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblDailyRange / 2 - -162
-                    If Math.Abs(70 - udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblMean - udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblDailyRange / 2) < dblTemp Then
+                    dblTemp = udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblMean - udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblDailyRange / 2 - TMin
+                    If Math.Abs(TMax - udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblMean - udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblDailyRange / 2) < dblTemp Then
                         ' dblTemp is narrowed by the room left above the mean plus half the daily
                         ' range. The lower distance is recomputed first. For example, a mean of
                         ' 20 and a daily range of 40 give |70 - 20 - 20| = 30, which is under
                         ' 20 - 20 + 162 = 162, so the annual range must lie within -60..60.
-                        dblTemp = Math.Abs(70 - udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblMean - udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblDailyRange / 2)
+                        dblTemp = Math.Abs(TMax - udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblMean - udtLocationData.udtCountryState(intCountryState).udtCity(intCity).udtNeighborhood(intNeighborhood).udtLocalClimate.udtTemperature.dblDailyRange / 2)
                     End If
 
                     'Get Annual Temperature Fluctuation range

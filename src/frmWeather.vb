@@ -322,7 +322,7 @@ ErrorHandler:
 
         ' These limits are wider than the ones GetWeatherNow applies, so any value accepted there
         ' passes here.
-        If udtWeatherNow.dblTemperature < -162.0# Or udtWeatherNow.dblTemperature > 70.0# Then
+        If udtWeatherNow.dblTemperature < TMin Or udtWeatherNow.dblTemperature > TMax Then
             Err.Raise(vbObjectError + 1, "frmWeather.WriteWeather", "Invalid udtWeatherNow.dblTemperature: " & udtWeatherNow.dblTemperature)
         End If
 
