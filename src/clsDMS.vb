@@ -44,7 +44,7 @@ Friend Class clsDMS
 Err_Handler:
         ' A range error is shown and clears blnValid, and the result stays 0. Other errors are
         ' printed and raised again.
-        If Err.Number = -2147221503 Then
+        If Err.Number = vbObjectError + 1 Then
             MsgBox("Error in " & Err.Source & ", " & Err.Description & _
                    vbNewLine & "Data from last saved location corrupted or missing. Loading default location.")
             blnValid = False
@@ -101,7 +101,7 @@ Err_Handler:
         End If
         Exit Sub
 Err_Handler:
-        If Err.Number = -2147221503 Then
+        If Err.Number = vbObjectError + 1 Then
             MsgBox("Error in " & Err.Source & ", " & Err.Description & _
                    vbNewLine & "Data from last saved location corrupted or missing. Loading default location.")
         Else

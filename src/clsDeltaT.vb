@@ -175,7 +175,7 @@ Friend Class clsDeltaT
 Err_Handler:
         ' vbObjectError + 1 means a bad table and ends the program. vbObjectError + 2 is an
         ' out-of-range date, reported with blnValid set False. Error 53 is a missing file.
-        If Err.Number = -2147221503 Then
+        If Err.Number = vbObjectError + 1 Then
             MsgBox("Error in " & Err.Source & ", " & Err.Description)
             FileClose(1)
             End

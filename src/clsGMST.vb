@@ -63,7 +63,7 @@ Friend Class clsGMST
 Err_Handler:
         ' vbObjectError + 1 is shown to the user and marks the result invalid. Anything else is
         ' raised again.
-        If Err.Number = -2147221503 Then
+        If Err.Number = vbObjectError + 1 Then
             MsgBox("Error in " & Err.Source & ", " & Err.Description)
             blnValid = False
         Else
@@ -130,7 +130,7 @@ Err_Handler:
 
         Exit Sub
 Err_Handler:
-        If Err.Number = -2147221503 Then
+        If Err.Number = vbObjectError + 1 Then
             MsgBox("Error in " & Err.Source & ", " & Err.Description)
             blnValid = False
         Else
@@ -179,7 +179,7 @@ Err_Handler:
 Err_Handler:
         ' vbObjectError + 1 is shown to the user and marks the result invalid. Anything else is
         ' raised again.
-        If Err.Number = -2147221503 Then
+        If Err.Number = vbObjectError + 1 Then
             MsgBox("Error in " & Err.Source & ", " & Err.Description)
             blnValid = False
         Else

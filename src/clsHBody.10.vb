@@ -232,7 +232,7 @@ Partial Friend Class clsHBody
 errhandler: 
 		' Only this error is shown to the user and reported through blnValid. Others are
 		' re-raised.
-		If Err.Number = -2147221503 Then
+		If Err.Number = vbObjectError + 1 Then
 			MsgBox("Error in " & Err.Source & ", " & Err.Description)
 			blnValid = False
 		Else

@@ -150,7 +150,7 @@ ErrTrap:
         ' Only this error number is shown to the user and ends the sub. Any other error is logged
         ' and raised again to the caller.
         If Not OutFile Is Nothing Then OutFile.close()
-        If Err.Number = -2147221503 Then
+        If Err.Number = vbObjectError + 1 Then
             MsgBox("Error in " & Err.Source & ", " & Err.Description)
             blnOK = False
         Else

@@ -1425,7 +1425,7 @@ Friend Class frmGraph
 					intTargetBody = intTargetBody + 1
 				Loop
 				If Not strHBody = udtStar(intTargetBody - 7).strName(0) Then
-					Err.Raise(-2147221503, "frmGraph.CalcCurve", "Invalid heavenly body " & strHBody)
+					Err.Raise(vbObjectError + 1, "frmGraph.CalcCurve", "Invalid heavenly body " & strHBody)
 				End If
 		End Select
 

@@ -38,7 +38,7 @@ Partial Friend Class frmLocation
             ' Time zone history is stored per country/state, so coordinates alone give no history
             ' to load.
             If CBool(blnForceTZLoad) Then
-                Err.Raise(-2147221503, "frmLocation.GetPositionFromName", "Cannot load time zone data without the name of a country")
+                Err.Raise(vbObjectError + 1, "frmLocation.GetPositionFromName", "Cannot load time zone data without the name of a country")
             End If
 
             ' Coordinates do not identify a named place, so the name fields are left as they are.
@@ -47,7 +47,7 @@ Partial Friend Class frmLocation
             ' A non-numeric height, such as an empty string, means sea level (0).
             If IsNumeric(strNeighborhood) Then
                 If CDbl(strNeighborhood) < HeightMin Or CDbl(strNeighborhood) > HeightMax Then
-                    Err.Raise(-2147221503, "frmLocation.GetPositionFromName", "Height above sea level out of range: " & strNeighborhood)
+                    Err.Raise(vbObjectError + 1, "frmLocation.GetPositionFromName", "Height above sea level out of range: " & strNeighborhood)
                 End If
                 udtThisLocation.dblHeight = CDbl(strNeighborhood)
             Else
@@ -58,14 +58,14 @@ Partial Friend Class frmLocation
             ' and clears blnValid, so the rejected value stays in udtThisLocation.
             udtThisLocation.dblLatitude = CDbl(strCity)
             If CDbl(strCity) < -90 Or CDbl(strCity) > 90 Then
-                Err.Raise(-2147221503, "frmLocation.GetPositionFromName", "Latitude out of range: " & strCity)
+                Err.Raise(vbObjectError + 1, "frmLocation.GetPositionFromName", "Latitude out of range: " & strCity)
             End If
 
             udtThisLocation.dblLongitude = CDbl(strCountry)
             ' Half-open range: -180 is rejected and 180 is accepted, so each meridian has one
             ' value.
             If CDbl(strCountry) <= -180 Or CDbl(strCountry) > 180 Then
-                Err.Raise(-2147221503, "frmLocation.GetPositionFromName", "Longitude out of range: " & strCountry)
+                Err.Raise(vbObjectError + 1, "frmLocation.GetPositionFromName", "Longitude out of range: " & strCountry)
             End If
 
             udtDMS.ToDMS(udtThisLocation.dblLatitude, udtThisLocation.udtLatitude, True)
@@ -201,18 +201,18 @@ Partial Friend Class frmLocation
 
         ' These checks run on both the coordinate and the name path.
         If udtThisLocation.dblHeight < HeightMin Or udtThisLocation.dblHeight > HeightMax Then
-            Err.Raise(-2147221503, "frmLocation.GetPositionFromName", "Output height out of range: " & udtThisLocation.dblHeight)
+            Err.Raise(vbObjectError + 1, "frmLocation.GetPositionFromName", "Output height out of range: " & udtThisLocation.dblHeight)
         End If
         If udtThisLocation.dblLatitude < -90 Or udtThisLocation.dblLatitude > 90 Then
-            Err.Raise(-2147221503, "frmLocation.GetPositionFromName", "Output latitude out of range: " & udtThisLocation.dblLatitude)
+            Err.Raise(vbObjectError + 1, "frmLocation.GetPositionFromName", "Output latitude out of range: " & udtThisLocation.dblLatitude)
         End If
         If udtThisLocation.dblLongitude < -180 Or udtThisLocation.dblLongitude > 180 Then
-            Err.Raise(-2147221503, "frmLocation.GetPositionFromName", "Output longitude out of range: " & udtThisLocation.dblLongitude)
+            Err.Raise(vbObjectError + 1, "frmLocation.GetPositionFromName", "Output longitude out of range: " & udtThisLocation.dblLongitude)
         End If
         ' The Location's own offset must lie within ±14 hours, the same limit used for each
         ' history entry.
         If udtThisLocation.dblTZ < -14 Or udtThisLocation.dblTZ > 14 Then
-            Err.Raise(-2147221503, "frmLocation.GetPositionFromName", "Output time zone out of range: " & udtThisLocation.dblTZ)
+            Err.Raise(vbObjectError + 1, "frmLocation.GetPositionFromName", "Output time zone out of range: " & udtThisLocation.dblTZ)
         End If
 
         ' This runs for coordinate input too, using whatever history the Location already holds.
@@ -221,12 +221,12 @@ Partial Friend Class frmLocation
 
         Exit Sub
 
-' -2147221503 is vbObjectError + 1, the number raised for every validation failure in this form.
+' vbObjectError + 1 is the number raised for every validation failure in this form.
 ' Only those are shown to the user here.
 ErrorHandler: 'error handling
 
         'format the error if it is a known error
-        If Err.Number = -2147221503 Then
+        If Err.Number = vbObjectError + 1 Then
 
             'display it
             MsgBox("Error in " & Err.Source & ", " & Err.Description)
@@ -259,7 +259,7 @@ ErrorHandler: 'error handling
 
         'check the time zone history
         If intNTZ < 1S Or intNTZ > 32766S Then
-            Err.Raise(-2147221503, strSubroutine, "Number of time zone histories out of range: " & intNTZ)
+            Err.Raise(vbObjectError + 1, strSubroutine, "Number of time zone histories out of range: " & intNTZ)
         End If
         ' Every entry is checked, even after an earlier one fails, so one call can show several
         ' messages.
@@ -268,11 +268,11 @@ ErrorHandler: 'error handling
 
                 'check the time zone
                 If .dblTZ < -14 Or .dblTZ > 14 Then
-                    Err.Raise(-2147221503, strSubroutine, "Invalid time zone in time zone history " & intK & ": " & .dblTZ)
+                    Err.Raise(vbObjectError + 1, strSubroutine, "Invalid time zone in time zone history " & intK & ": " & .dblTZ)
                 End If
                 ' This applies whether or not blnLast is set.
                 If Abs(.dblLast) > 1.059225E+07 Then
-                    Err.Raise(-2147221503, strSubroutine, "Invalid end date of zone in time zone history " & intK & ": " & .dblLast)
+                    Err.Raise(vbObjectError + 1, strSubroutine, "Invalid end date of zone in time zone history " & intK & ": " & .dblLast)
                 End If
 
                 If .blnDST Then
@@ -283,16 +283,16 @@ ErrorHandler: 'error handling
 
                     'check if it is a valid date
                     If .udtDSTEnd.enmDateType <> DateType.gregorian And Not .udtDSTEnd.enmDateType = DateType.Hebrew Then
-                        Err.Raise(-2147221503, strSubroutine, "Invalid end date type in time zone history " & intK & ": " & .udtDSTEnd.enmDateType)
+                        Err.Raise(vbObjectError + 1, strSubroutine, "Invalid end date type in time zone history " & intK & ": " & .udtDSTEnd.enmDateType)
                     End If
                     If .udtDSTEnd.intMonthNo < 1S Or .udtDSTEnd.intMonthNo > 12S Then
-                        Err.Raise(-2147221503, "frmLocation.GetPositionFromName", "Invalid end month in time zone history " & intK & ": " & .udtDSTEnd.intMonthNo)
+                        Err.Raise(vbObjectError + 1, "frmLocation.GetPositionFromName", "Invalid end month in time zone history " & intK & ": " & .udtDSTEnd.intMonthNo)
                     End If
                     ' A date of 0 passes this check.
                     If .udtDSTEnd.intDate < 0S Or .udtDSTEnd.intDate > 31S Or _
                             ((.udtDSTEnd.intMonthNo = 2S Or .udtDSTEnd.intMonthNo = 4S Or .udtDSTEnd.intMonthNo = 6S Or .udtDSTEnd.intMonthNo = 9S Or .udtDSTEnd.intMonthNo = 11S) And .udtDSTEnd.intDate = 31S) Or _
                             (.udtDSTEnd.intMonthNo = 2S And .udtDSTEnd.intDate = 30S) Then
-                        Err.Raise(-2147221503, "frmLocation.GetPositionFromName", "Invalid date of month in time zone history " & intK & ": " & .udtDSTEnd.intDate)
+                        Err.Raise(vbObjectError + 1, "frmLocation.GetPositionFromName", "Invalid date of month in time zone history " & intK & ": " & .udtDSTEnd.intDate)
                     End If
 
                 End If
@@ -304,7 +304,7 @@ ErrorHandler: 'error handling
 ErrorHandler: 'error handling
 
         'format the error if it is a known error
-        If Err.Number = -2147221503 Then
+        If Err.Number = vbObjectError + 1 Then
 
             'display it
             MsgBox("Error in " & Err.Source & ", " & Err.Description & vbCrLf)
@@ -346,27 +346,27 @@ ErrorHandler: 'error handling
         With udtDSTChange
             ' Only Gregorian and Hebrew rules are accepted.
             If .enmDateType <> DateType.gregorian And Not .enmDateType = DateType.Hebrew Then
-                Err.Raise(-2147221503, strSubroutine, "Invalid " & strEnd & " date type in time zone history " & intI & ": " & .enmDateType)
+                Err.Raise(vbObjectError + 1, strSubroutine, "Invalid " & strEnd & " date type in time zone history " & intI & ": " & .enmDateType)
             End If
             If .intMonthNo < 1S Or .intMonthNo > 12S Then
-                Err.Raise(-2147221503, strSubroutine, "Invalid " & strEnd & " month in time zone history " & intI & ": " & .intMonthNo)
+                Err.Raise(vbObjectError + 1, strSubroutine, "Invalid " & strEnd & " month in time zone history " & intI & ": " & .intMonthNo)
             End If
             ' Day 31 is rejected for Hebrew months and for February, April, June, September and
             ' November. February 29 passes but 30 does not.
             If .intDate < 0S Or .intDate > 31S Or _
                     ((.enmDateType = DateType.Hebrew Or .intMonthNo = 2S Or .intMonthNo = 4S Or .intMonthNo = 6S Or .intMonthNo = 9S Or .intMonthNo = 11S) And .intDate = 31S) Or _
                     (.intMonthNo = 2S And .intDate = 30S) Then
-                Err.Raise(-2147221503, strSubroutine, "Invalid " & strEnd & " date of month in time zone history " & intI & ": " & .intDate)
+                Err.Raise(vbObjectError + 1, strSubroutine, "Invalid " & strEnd & " date of month in time zone history " & intI & ": " & .intDate)
             End If
             ' Allowed ranges are day of week 0–6, hour 0–23 and week 0–5.
             If .intDayOfWeek < 0S Or .intDayOfWeek > 6S Then
-                Err.Raise(-2147221503, strSubroutine, "Invalid " & strEnd & " day of week in time zone history " & intI & ": " & .intDayOfWeek)
+                Err.Raise(vbObjectError + 1, strSubroutine, "Invalid " & strEnd & " day of week in time zone history " & intI & ": " & .intDayOfWeek)
             End If
             If .intHour < 0S Or .intHour > 23S Then
-                Err.Raise(-2147221503, strSubroutine, "Invalid " & strEnd & " hour in time zone history " & intI & ": " & .intHour)
+                Err.Raise(vbObjectError + 1, strSubroutine, "Invalid " & strEnd & " hour in time zone history " & intI & ": " & .intHour)
             End If
             If .intWeekNo < 0S Or .intWeekNo > 5S Then
-                Err.Raise(-2147221503, strSubroutine, "Invalid " & strEnd & " week in time zone history " & intI & ": " & .intWeekNo)
+                Err.Raise(vbObjectError + 1, strSubroutine, "Invalid " & strEnd & " week in time zone history " & intI & ": " & .intWeekNo)
             End If
         End With
         Exit Sub
@@ -374,7 +374,7 @@ ErrorHandler: 'error handling
 ErrorHandler: 'error handling
 
         'format the error if it is a known error
-        If Err.Number = -2147221503 Then
+        If Err.Number = vbObjectError + 1 Then
 
             'display it
             MsgBox("Error in " & Err.Source & ", " & Err.Description & vbCrLf)

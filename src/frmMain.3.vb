@@ -133,7 +133,7 @@ Partial Friend Class frmMain
 		blnValid = True
 		' Raises this routine's own error number, so the handler below shows a message and returns
 		' with blnValid false instead of re-raising.
-		If System.Math.Abs(dblFix) > 1.0592252E+07 Then Err.Raise(Number:=- 2147221503, Source:="frmMain.FixedToTime", Description:="Magnitude of dblFix too large: " & CStr(dblFix))
+		If System.Math.Abs(dblFix) > 1.0592252E+07 Then Err.Raise(Number:=vbObjectError + 1, Source:="frmMain.FixedToTime", Description:="Magnitude of dblFix too large: " & CStr(dblFix))
 		
 		Select Case enmType
 			Case Main.TimeType.utc
@@ -160,7 +160,7 @@ Partial Friend Class frmMain
 				clsSeasonal.ToSeasonal(dblFix, udtTimeOut, blnValid)
 				clsSeasonal.ToSeasonal(dblStart, udtTimeStart, blnValid)
 			Case Else
-				Err.Raise(Number:=- 2147221503, Source:="frmMain.FixedToTime", Description:="Invalid time type: " & CStr(Main.udtTime.enmTimeType))
+				Err.Raise(Number:=vbObjectError + 1, Source:="frmMain.FixedToTime", Description:="Invalid time type: " & CStr(Main.udtTime.enmTimeType))
 		End Select
 		
 		If Not blnValid Then Exit Sub
@@ -221,7 +221,7 @@ Partial Friend Class frmMain
 FixedToTimeError: 
 		' Only this routine's own error number is handled here; any other error is printed to the
 		' debug output and raised again.
-		If Err.Number = - 2147221503 Then
+		If Err.Number = vbObjectError + 1 Then
 			'My error
 			MsgBox("Error in " & Err.Source & ", " & Err.Description)
 			blnValid = False
