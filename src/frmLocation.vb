@@ -84,6 +84,10 @@ Partial Friend Class frmLocation
 	Public WithEvents optDMS As System.Windows.Forms.RadioButton
 	Public WithEvents cboNeighborhood As System.Windows.Forms.ComboBox
 	Public WithEvents lblCountry As System.Windows.Forms.Label
+	Public WithEvents lblCity As System.Windows.Forms.Label
+	Public WithEvents lblHeightM As System.Windows.Forms.Label
+	Public WithEvents lblHeight As System.Windows.Forms.Label
+	Public WithEvents lblNeighborhood As System.Windows.Forms.Label
 	Public WithEvents cmdDefault As System.Windows.Forms.Button
 #End Region
 	Private blnAllowChange As Boolean
