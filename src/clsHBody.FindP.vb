@@ -34,7 +34,7 @@ Partial Friend Class clsHBody
 		blnValid = True
 		With frmDate
 			i = 0 'Default counter
-			lngDate = .ToLngDate(CDbl((dblTMin + dblTMax) / 2), blnValid) 'Use everything at the noon of the date of observation
+			lngDate = .ToLngDate((dblTMin + dblTMax) / 2, blnValid) 'Use everything at the noon of the date of observation
 			If Not blnValid Then
 				Exit Function
 			End If
@@ -56,14 +56,14 @@ Partial Friend Class clsHBody
 					i = 0
 					' Steps back, then forward, one day at a time until the Sun event lies within
 					' one day of the window midpoint.
-					Do While dblNoon > CDbl((dblTMin + dblTMax) / 2) + 1
+					Do While dblNoon > (dblTMin + dblTMax) / 2 + 1
 						i = i - 1
 						RiseSet("Sun", lngDate + i, blnEven, dblNoon, False, NSStatic, NSFudge, blnValid)
 						If Not blnValid Then
 							Exit Function
 						End If
 					Loop 
-					Do While dblNoon < CDbl((dblTMin + dblTMax) / 2) - 1
+					Do While dblNoon < (dblTMin + dblTMax) / 2 - 1
 						i = i + 1
 						RiseSet("Sun", lngDate + i, blnEven, dblNoon, False, NSStatic, NSFudge, blnValid)
 						If Not blnValid Then
@@ -73,9 +73,9 @@ Partial Friend Class clsHBody
 					If blnEven Then
 						' Start point is 4/9 of the way from the far window edge toward the Sun
 						' event. For example, an event at 10.0 and dblTMax 10.9 give 10.5.
-						THB(2) = CDbl((4 * dblNoon + 5 * dblTMax) / 9)
+						THB(2) = (4 * dblNoon + 5 * dblTMax) / 9
 					Else
-						THB(2) = CDbl((4 * dblNoon + 5 * dblTMin) / 9)
+						THB(2) = (4 * dblNoon + 5 * dblTMin) / 9
 					End If
 					
 					'Adjust to day on which body is over 3 degrees above either
@@ -106,11 +106,11 @@ Partial Friend Class clsHBody
 						' If day stepping pushed the start past the window, fall back to the
 						' midpoint.
 						If THB(2) > dblTMax Then
-							THB(2) = CDbl((dblTMin + dblTMax) / 2)
+							THB(2) = (dblTMin + dblTMax) / 2
 						End If
 					End If
 				Else
-					THB(2) = CDbl((dblTMax + dblTMin) / 2)
+					THB(2) = (dblTMax + dblTMin) / 2
 				End If
 				
 				PHB(0) = HBProbVis(strHBody, THB(0), blnValid)
@@ -128,12 +128,12 @@ Partial Friend Class clsHBody
 				' Continues while the middle sample beats either end by more than dblLim. Each
 				' pass halves the bracket.
 				Do While PHB(2) - PHB(0) > dblLim Or PHB(2) - PHB(4) > dblLim
-					THB(1) = CDbl((THB(0) + THB(2)) / 2)
+					THB(1) = (THB(0) + THB(2)) / 2
 					PHB(1) = HBProbVis(strHBody, THB(1), blnValid)
 					If Not blnValid Then
 						Exit Function
 					End If
-					THB(3) = CDbl((THB(2) + THB(4)) / 2)
+					THB(3) = (THB(2) + THB(4)) / 2
 					PHB(3) = HBProbVis(strHBody, THB(3), blnValid)
 					If Not blnValid Then
 						Exit Function
@@ -202,7 +202,7 @@ Partial Friend Class clsHBody
 						dblFindT = THB(2)
 					End If
 				Else
-					THB(1) = CDbl((dblTMin + dblTMax) / 2)
+					THB(1) = (dblTMin + dblTMax) / 2
 					PHB(1) = HBProbVis(strHBody, THB(1), blnValid)
 					If Not blnValid Then
 						Exit Function
@@ -217,7 +217,7 @@ Partial Friend Class clsHBody
 							THB(0) = THB(1)
 							PHB(0) = PHB(1)
 						End If
-						THB(1) = CDbl((THB(0) + THB(2)) / 2)
+						THB(1) = (THB(0) + THB(2)) / 2
 						PHB(1) = HBProbVis(strHBody, THB(1), blnValid)
 						If Not blnValid Then
 							Exit Function
