@@ -198,7 +198,7 @@ L_ErrorHandler:
         Dim intMaxEntries As Integer
         Dim udtMoon As HBody, udtSun As HBody
         Dim dblRingMajorAxis As Double, dblArcSun As Double, dblArcMoon As Double, dblRingTilt As Double
-        Dim dblRingMinorAxis As Double, dblAngleObjEarthSun As Double, dblDeltaU As Double, dblFracVisible As Double
+        Dim dblRingMinorAxis As Double, dblDistMoonSun As Double, dblDeltaU As Double, dblFracVisible As Double
         Dim dblPHBodyObj As Double, dblSaturnLong As Double, dblRingNode As Double, dblOverlap As Double
         Dim dblDistProduct As Double, dblJ2000 As Double, dblU1 As Double, dblU2 As Double, dblInnerOverlap As Double
         Dim CoefMoonMagnitude(2) As Double
@@ -328,13 +328,13 @@ L_ErrorHandler:
                 TrueHBody("Sun", dblFix, udtSun, blnValid)
                 If Not blnValid Then Exit Function
                 ' Moon-Sun distance in AU
-                dblAngleObjEarthSun = Math.Sqrt(Square(udtHBody.DistanceTopo) + Square(udtSun.DistanceTopo) - 2 * udtHBody.DistanceTopo * udtSun.DistanceTopo * cosD(udtHBody.ElongationTopo)) / 149597870.0
-                If dblAngleObjEarthSun < 0.9 Or dblAngleObjEarthSun > 1.1 Then
-                    Err.Raise(vbObjectError + 1, "cHBody.Magnitude", "Invalid Moon-Sun distnce " & CStr(dblAngleObjEarthSun))
+                dblDistMoonSun = Math.Sqrt(Square(udtHBody.DistanceTopo) + Square(udtSun.DistanceTopo) - 2 * udtHBody.DistanceTopo * udtSun.DistanceTopo * cosD(udtHBody.ElongationTopo)) / 149597870.0
+                If dblDistMoonSun < 0.9 Or dblDistMoonSun > 1.1 Then
+                    Err.Raise(vbObjectError + 1, "cHBody.Magnitude", "Invalid Moon-Sun distnce " & CStr(dblDistMoonSun))
                 End If
                 ' Table values refer to 384400 km from Earth and 1 AU from the Sun. At 405000 km
                 ' and 1.01 AU the term is 5*log10(1.0536*1.01) = +0.135 magnitude.
-                Magnitude = Interp(CoefMoonMagnitude, (dblPHBodyObj - DegMoonIdx), 3, False) + 5 * Log10(udtHBody.DistanceTopo / 384400 * dblAngleObjEarthSun)
+                Magnitude = Interp(CoefMoonMagnitude, (dblPHBodyObj - DegMoonIdx), 3, False) + 5 * Log10(udtHBody.DistanceTopo / 384400 * dblDistMoonSun)
 
                 ' Find the fovial and peripheral magnitudes
                 If DegMoonIdx < 0 Then
@@ -347,7 +347,7 @@ L_ErrorHandler:
                     CoefMoonMagnitude(1) = dblMoonMag(1, DegMoonIdx + 1)
                     CoefMoonMagnitude(2) = dblMoonMag(1, DegMoonIdx + 2)
                 End If
-                dblFovMag = Interp(CoefMoonMagnitude, (dblPHBodyObj - DegMoonIdx), 3, False) + 5 * Log10(udtHBody.DistanceTopo / 384400 * dblAngleObjEarthSun)
+                dblFovMag = Interp(CoefMoonMagnitude, (dblPHBodyObj - DegMoonIdx), 3, False) + 5 * Log10(udtHBody.DistanceTopo / 384400 * dblDistMoonSun)
 
                 If DegMoonIdx < 0 Then
                     CoefMoonMagnitude(0) = dblMoonMag(2, 1)
@@ -359,7 +359,7 @@ L_ErrorHandler:
                     CoefMoonMagnitude(1) = dblMoonMag(2, DegMoonIdx + 1)
                     CoefMoonMagnitude(2) = dblMoonMag(2, DegMoonIdx + 2)
                 End If
-                dblPerMag = Interp(CoefMoonMagnitude, (dblPHBodyObj - DegMoonIdx), 3, False) + 5 * Log10(udtHBody.DistanceTopo / 384400 * dblAngleObjEarthSun)
+                dblPerMag = Interp(CoefMoonMagnitude, (dblPHBodyObj - DegMoonIdx), 3, False) + 5 * Log10(udtHBody.DistanceTopo / 384400 * dblDistMoonSun)
 
             Case "Mercury", "Venus", "Mars", "Jupiter", "Saturn"
                 ' Phase angle of the planet

@@ -43,7 +43,7 @@ Partial Class clsHBody
 
         Dim dblAS As Double
         Dim dblDST As Double
-        Dim dblElongMoonSun As Double
+        Dim dblDistBodySun As Double
 
         Dim dblSinAR(2) As Double
 
@@ -287,13 +287,13 @@ Partial Class clsHBody
                     udtHBody.Radius = asinD(dblRadiusKm / 2.0# / udtHBody.DistanceTopo)
                     ' By the law of cosines over the observer-to-body and observer-to-Sun sides,
                     ' this gives the body-to-Sun distance, not an angle.
-                    dblElongMoonSun = Math.Sqrt(Square(udtHBody.DistanceTopo) + Square(udtSun.DistanceTopo) - 2 * udtHBody.DistanceTopo * udtSun.DistanceTopo * cosD(udtHBody.ElongationTopo))
+                    dblDistBodySun = Math.Sqrt(Square(udtHBody.DistanceTopo) + Square(udtSun.DistanceTopo) - 2 * udtHBody.DistanceTopo * udtSun.DistanceTopo * cosD(udtHBody.ElongationTopo))
 
                     '*** Earth to Moon to Sun angle, (approx.)
-                    If Square(udtHBody.DistanceTopo) + Square(dblElongMoonSun) < Square(udtSun.DistanceTopo) Then
-                        dblX = 90.0# - asinD(sinD(udtHBody.ElongationTopo) * udtSun.DistanceTopo / dblElongMoonSun)
+                    If Square(udtHBody.DistanceTopo) + Square(dblDistBodySun) < Square(udtSun.DistanceTopo) Then
+                        dblX = 90.0# - asinD(sinD(udtHBody.ElongationTopo) * udtSun.DistanceTopo / dblDistBodySun)
                     Else
-                        dblX = asinD(sinD(udtHBody.ElongationTopo) * udtSun.DistanceTopo / dblElongMoonSun) - 90.0#
+                        dblX = asinD(sinD(udtHBody.ElongationTopo) * udtSun.DistanceTopo / dblDistBodySun) - 90.0#
                     End If
 
                     dblSD = asinD(1505.152 / udtHBody.DistanceTopo)
@@ -371,13 +371,13 @@ Partial Class clsHBody
 
                 '*** Semidiameter, planet-Sun dist.
                 udtHBody.Radius = asinD(dblRadiusKm / 2.0# / udtHBody.DistanceTopo)
-                dblElongMoonSun = Math.Sqrt(Square(udtHBody.DistanceTopo) + Square(udtSun.DistanceTopo) - 2.0# * udtSun.DistanceTopo * udtHBody.DistanceTopo * cosD(udtHBody.ElongationTopo))
+                dblDistBodySun = Math.Sqrt(Square(udtHBody.DistanceTopo) + Square(udtSun.DistanceTopo) - 2.0# * udtSun.DistanceTopo * udtHBody.DistanceTopo * cosD(udtHBody.ElongationTopo))
 
                 '*** Earth-planet-Sun angle, (approx.)
-                If Square(udtHBody.DistanceTopo) + Square(dblElongMoonSun) < Square(udtSun.DistanceTopo) Then
-                    dblX = 90.0# - asinD(sinD(udtHBody.ElongationTopo) * udtSun.DistanceTopo / dblElongMoonSun)
+                If Square(udtHBody.DistanceTopo) + Square(dblDistBodySun) < Square(udtSun.DistanceTopo) Then
+                    dblX = 90.0# - asinD(sinD(udtHBody.ElongationTopo) * udtSun.DistanceTopo / dblDistBodySun)
                 Else
-                    dblX = asinD(sinD(udtHBody.ElongationTopo) * udtSun.DistanceTopo / dblElongMoonSun) - 90.0#
+                    dblX = asinD(sinD(udtHBody.ElongationTopo) * udtSun.DistanceTopo / dblDistBodySun) - 90.0#
                 End If
 
 

@@ -141,21 +141,21 @@ ErrorHandler:
 
         'Variables for local use only
         Dim intJD As Integer, intT As Short, intHourAngle As Short, _
-        blnIllumNorm As Boolean
+        blnValid As Boolean
 
         'Convert from date and time to JD
-        intJD = frmDate.ToLngDate(dblDate + dblTime, blnIllumNorm)
+        intJD = frmDate.ToLngDate(dblDate + dblTime, blnValid)
 
         'Is the moon up?
-        blnEvening = oHBody.EveningSight("Moon", intJD, blnIllumNorm)
+        blnEvening = oHBody.EveningSight("Moon", intJD, blnValid)
 
         strTextTemp = ""
-        SetCriterion(udtLimitValue, blnIllumNorm)
+        SetCriterion(udtLimitValue, blnValid)
 
         'Calculate data for moon
         Criterion(intJD, dblSeit, intT, intHourAngle, _
             dblIllum, udtLimitValue, dblQ, _
-            dblDT, dblVMagSun, blnIllumNorm, dblMAlt, dblVMagMoon)
+            dblDT, dblVMagSun, blnValid, dblMAlt, dblVMagMoon)
 
         If intT = 1 Then
             ' Text offsets step by 2, so an intLanguage above 1 would read the next entry's text.
@@ -254,7 +254,7 @@ ErrorHandler:
             If dblDT >= 0 Then
                 'Moon scheint mindestens kurz nacht
                 oHBody.RiseSet("Sun", intJD, blnEvening, dblTimeSet, False, _
-                    blnNeverRises, blnNeverSets, blnIllumNorm, dblVMagSun, False, 0)
+                    blnNeverRises, blnNeverSets, blnValid, dblVMagSun, False, 0)
                 ' blnEvening chooses the evening or the morning text.
                 If blnEvening Then
                     strTextTemp = strTextTemp & vbCrLf & _
@@ -291,11 +291,11 @@ ErrorHandler:
 
             'Sicherstellen, dass immer aktuellwerte berechnet werden
             oHBody.RiseSet("Sun", intJD, blnEvening, dblTimeSet, False, _
-                    blnNeverRises, blnNeverSets, blnIllumNorm, 0, False, 0)
+                    blnNeverRises, blnNeverSets, blnValid, 0, False, 0)
 
             'true place of sun und moon necessary
-            Call oHBody.TrueHBody("Sun", dblTimeSet, trueSun, blnIllumNorm)
-            Call oHBody.TrueHBody("Moon", dblTimeSet, trueHMoon, blnIllumNorm) 'Also für m=1, dabei werden die Winkel nicht berücksichtigt
+            Call oHBody.TrueHBody("Sun", dblTimeSet, trueSun, blnValid)
+            Call oHBody.TrueHBody("Moon", dblTimeSet, trueHMoon, blnValid) 'Also für m=1, dabei werden die Winkel nicht berücksichtigt
 
             ' Both altitudes and azimuths are taken at sunset, the moment the Sun stands on the
             ' horizon.
