@@ -109,6 +109,7 @@ Partial Class frmLocation
 
         'get next tz changes
         intNTZ = udtLocationData.udtCountryState(intCountryState).intNTZ
+        udtThisLocation.intNTZ = intNTZ
         ' ReDim takes an upper bound, so the array holds intNTZ + 1 entries and only the first
         ' intNTZ are filled.
         ReDim udtThisLocation.udtTZ(intNTZ)

@@ -294,8 +294,9 @@ Partial Friend Class frmLocation
     ''' <summary>
     ''' Returns True when any form field differs from the stored location. DMS mode compares the
     ''' separate parts and the time zone in hours and minutes; decimal mode compares the decimal
-    ''' values. The shared fields below are compared in both modes. The boxes are read with Val, so
-    ''' an empty box counts as a change and reaches cmdOK_Click's checks.
+    ''' values, each box signed by its direction buttons. The shared fields below are compared in
+    ''' both modes. The boxes are read with Val, so an empty box counts as a change and reaches
+    ''' cmdOK_Click's checks.
     ''' </summary>
     Private Function blnChanged() As Boolean
 
@@ -316,9 +317,9 @@ Partial Friend Class frmLocation
         Else
             'In Decimal Degrees mode.
             blnChanged = _
-                Main.udtLocation.dblLatitude <> Val(txtLat.Text) Or _
-                Main.udtLocation.dblLongitude <> Val(txtLong.Text) Or _
-                Main.udtLocation.dblTZ <> Val(txtTZ.Text)
+                Main.udtLocation.dblLatitude <> IIf(optSouth.Checked, -1, 1) * Val(txtLat.Text) Or _
+                Main.udtLocation.dblLongitude <> IIf(optWest.Checked, -1, 1) * Val(txtLong.Text) Or _
+                Main.udtLocation.dblTZ <> IIf(optBehind.Checked, -1, 1) * Val(txtTZ.Text)
         End If
 
         ' These comparisons are shared by both modes. The name comparisons index the location

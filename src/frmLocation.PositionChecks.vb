@@ -164,7 +164,7 @@ Partial Friend Class frmLocation
                         ' ReDim without Preserve discards any history the Location held before.
                         ReDim udtThisLocation.udtTZ(udtThisLocation.intNTZ - 1S)
 
-                        ReDim Preserve udtTemp(udtThisLocation.intNTZ - 1S)
+                        udtTemp = udtLocationData.udtCountryState(intC).udtTZ
 
                         'read in the time zone date
                         For j = 0S To udtThisLocation.intNTZ - 1S
@@ -184,11 +184,13 @@ Partial Friend Class frmLocation
                                     .udtDSTStart.intHour = udtTemp(j).udtDSTStart.intHour
                                     .udtDSTStart.intMonthNo = udtTemp(j).udtDSTStart.intMonthNo
                                     .udtDSTStart.intWeekNo = udtTemp(j).udtDSTStart.intWeekNo
+                                    .udtDSTStart.enmDateType = udtTemp(j).udtDSTStart.enmDateType
                                     .udtDSTEnd.intDate = udtTemp(j).udtDSTEnd.intDate
                                     .udtDSTEnd.intDayOfWeek = udtTemp(j).udtDSTEnd.intDayOfWeek
                                     .udtDSTEnd.intHour = udtTemp(j).udtDSTEnd.intHour
                                     .udtDSTEnd.intMonthNo = udtTemp(j).udtDSTEnd.intMonthNo
                                     .udtDSTEnd.intWeekNo = udtTemp(j).udtDSTEnd.intWeekNo
+                                    .udtDSTEnd.enmDateType = udtTemp(j).udtDSTEnd.enmDateType
                                 End If
                             End With
                         Next j

@@ -1184,7 +1184,7 @@ FromAMPMError:
 		'------------------------------------------------------------------------------------
 		'Prompt for information
 		'------------------------------------------------------------------------------------
-		If (DefaultTime.bln24Hr <> opt24Hr.Checked) And (cboTimeType.SelectedIndex < 4) Or (DefaultTime.blnPM <> optPM.Checked) And Not (opt24Hr.Checked) And (cboTimeType.SelectedIndex <> 4) And (cboTimeType.SelectedIndex <> 5) Or (DefaultTime.blnSecondTime <> opt2.Checked) Or (CInt(DefaultTime.enmTimeType) <> cboTimeType.SelectedIndex) Or (DefaultTime.udtDms.dblSeconds <> CDbl(txtSeconds.Text)) Or (DefaultTime.udtDms.intDegreesHours <> CDbl(txtHours.Text)) Or (DefaultTime.udtDms.intMinutes <> CDbl(txtMinutes.Text)) Then
+		If (DefaultTime.bln24Hr <> opt24Hr.Checked) And (cboTimeType.SelectedIndex < 4) Or (DefaultTime.blnPM <> optPM.Checked) And Not (opt24Hr.Checked) And (cboTimeType.SelectedIndex <> 4) And (cboTimeType.SelectedIndex <> 5) Or (DefaultTime.blnSecondTime <> opt2.Checked) Or (CInt(DefaultTime.enmTimeType) <> cboTimeType.SelectedIndex) Or (DefaultTime.udtDms.dblSeconds <> Val(txtSeconds.Text)) Or (DefaultTime.udtDms.intDegreesHours <> Val(txtHours.Text)) Or (DefaultTime.udtDms.intMinutes <> Val(txtMinutes.Text)) Then
 			
 			strMsgBox = strTexts(20 + intLanguage) '"Restore to defaults?"
 			MyMsgBox.ShowDialog()

@@ -116,6 +116,10 @@ Public Class DialogTests
         Assert.Equal(Main.TimeType.utc, Main.udtTime.enmTimeType)
         Assert.Equal(13S, Main.udtTime.udtDms.intDegreesHours)
         Assert.Equal(5S, Main.udtTime.udtDms.intMinutes)
+        ' Default after the hours box was cleared puts the default hours back.
+        f.txtHours.Text = ""
+        Answering(AddressOf f.cmdDefault.PerformClick)
+        Assert.Equal(CStr(Main.DefaultTime.udtDms.intDegreesHours), f.txtHours.Text)
     End Sub
 
     <Fact>
@@ -131,6 +135,10 @@ Public Class DialogTests
         Assert.Empty(Answering(AddressOf f.cmdOK.PerformClick))
         Assert.Equal("Greenwich", Main.udtLocation.strNeighborhood(0))
         Assert.Equal(51.48, Main.udtLocation.dblLatitude, 2)
+        ' New York State has three time-zone epochs, and the stored place takes all three.
+        f.cboCountry.SelectedIndex = 2
+        Assert.Empty(Answering(AddressOf f.cmdOK.PerformClick))
+        Assert.Equal(3S, Main.udtLocation.intNTZ)
         Dim f2 As frmLocation = Opened(Function() LunaCal.My.MyProject.Forms.frmLocation)
         Answering(AddressOf f2.cmdDefault.PerformClick)
         Answering(AddressOf f2.cmdOK.PerformClick)
@@ -446,6 +454,15 @@ Public Class DialogTests
                                             End Sub)
             Assert.Equal(30.0444, Main.udtLocation.dblLatitude)
             Assert.Contains("30.0444", window.lblLocation.Text)
+            ' Only the hemisphere changed: the place moves south, north and south again.
+            For Each blnSouth As Boolean In {True, False, True}
+                Modal(window.cmdChangeLocation, Sub(box)
+                                                    DirectCast(box, frmLocation).optSouth.Checked = blnSouth
+                                                    DirectCast(box, frmLocation).optNorth.Checked = Not blnSouth
+                                                    DirectCast(box, frmLocation).cmdOK.PerformClick()
+                                                End Sub)
+                Assert.Equal(If(blnSouth, -30.0444, 30.0444), Main.udtLocation.dblLatitude)
+            Next
         Finally
             IO.File.Delete("Curloc.txt")
             window.GetLastLocation(Main.udtDate.dblDayNumber)

@@ -151,6 +151,7 @@ Public Class MainWindowTests
             Dim blnValid As Boolean = True
             LunaCal.My.MyProject.Forms.frmLocation.GetPositionFromName("United Kingdom", "London", "Greenwich", blnValid, Main.udtLocation, True)
             Assert.True(blnValid)
+            Assert.True(Main.udtLocation.udtTZ(0).blnDST)
             f.cmdExit.PerformClick()
             Assert.False(f.Visible)
         End Using
