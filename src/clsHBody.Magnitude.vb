@@ -199,7 +199,7 @@ L_ErrorHandler:
         Dim udtMoon As HBody, udtSun As HBody
         Dim dblRingMajorAxis As Double, dblArcSun As Double, dblArcMoon As Double, dblRingTilt As Double
         Dim dblRingMinorAxis As Double, dblDistMoonSun As Double, dblDeltaU As Double, dblFracVisible As Double
-        Dim dblPHBodyObj As Double, dblSaturnLong As Double, dblRingNode As Double, dblOverlap As Double
+        Dim dblPHBodyObj As Double, dblSaturnLong As Double, dblSaturnLat As Double, dblRingNode As Double, dblOverlap As Double
         Dim dblDistProduct As Double, dblJ2000 As Double, dblU1 As Double, dblU2 As Double, dblInnerOverlap As Double
         Dim CoefMoonMagnitude(2) As Double
         Dim objReadResource As New clsReadResource
@@ -389,12 +389,12 @@ L_ErrorHandler:
                         dblRingTilt = asinD(sinD(dblPHBodyObj) * cosD(udtHBody.EclDecl) * sinD(udtHBody.EclLong - dblRingNode) - cosD(dblPHBodyObj) * sinD(udtHBody.EclDecl))
                         dblRingMajorAxis = 0.10426388888888889 / udtHBody.DistanceGeo * 149597870.0
                         dblRingMinorAxis = dblRingMajorAxis * sinD(Math.Abs(dblRingTilt))
-                        ' udtSaturnSave is never set in this method, so its L and R must already
+                        ' udtSaturnSave is never set in this method, so its L, B and R must already
                         ' describe Saturn at the same instant as udtHBody.
                         dblSaturnLong = udtSaturnSave.L - 0.01759 / udtSaturnSave.R
-                        dblRingMinorAxis = dblRingMinorAxis - 0.000764 * cosD(udtSaturnSave.L - 113.6655 - 0.8771 * dblJ2000) / udtSaturnSave.R
-                        dblU1 = atn2D(sinD(dblPHBodyObj) * sinD(dblRingMinorAxis) + cosD(dblPHBodyObj) * cosD(dblRingMinorAxis) * sinD(dblSaturnLong - dblRingNode), _
-                                      cosD(dblRingMinorAxis) * cosD(dblSaturnLong - dblRingNode))
+                        dblSaturnLat = udtSaturnSave.B - 0.000764 * cosD(udtSaturnSave.L - 113.6655 - 0.8771 * dblJ2000) / udtSaturnSave.R
+                        dblU1 = atn2D(sinD(dblPHBodyObj) * sinD(dblSaturnLat) + cosD(dblPHBodyObj) * cosD(dblSaturnLat) * sinD(dblSaturnLong - dblRingNode), _
+                                      cosD(dblSaturnLat) * cosD(dblSaturnLong - dblRingNode))
                         dblU2 = atn2D(sinD(dblPHBodyObj) * sinD(udtHBody.EclDecl) + cosD(dblPHBodyObj) * cosD(udtHBody.EclDecl) * sinD(udtHBody.EclLong - dblRingNode), _
                                       cosD(udtHBody.EclDecl) * cosD(udtHBody.EclLong - dblRingNode))
                         ' Bring dblU1 and dblU2 within 180 degrees of each other first, so

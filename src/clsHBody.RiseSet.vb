@@ -405,7 +405,7 @@ RiseSet2_Error:
             ElseIf dblPrevious - dblNext > DEG180 Then
                 dblNext = dblNext + DEG360
             End If
-            dblMeridianTime = dblMeridianTime - ((dblNext - dblPrevious) / 360)
+            dblMeridianTime = dblMeridianTime - ((dblNext - dblPrevious) / 360) + 1 + intDayShift
             'Longer routine gave worse result
             If dblMeridianTime - dblLocalFracDay > dblLocalFracDay - dblRiseSetTime Then
                 dblMeridianTime = dblRiseSetTime

@@ -132,7 +132,7 @@ Partial Friend Class clsHBody
                     Call Me.RiseSet(strHBody, lngFix + intHB, False, dblLunarAlt, True, blnNeverRises, blnNeverSets, blnValid, 0, True, 0)
                     If Not blnValid Then Exit Sub
                     If dblIllumFrac - dblLunarAlt > 1.8 Then
-                        Call Me.RiseSet(strHBody, lngFix + intHB, True, dblLunarAlt, True, blnNeverRises, blnNeverSets, blnValid, 0, True, 0)
+                        Call Me.RiseSet(strHBody, lngFix + intHB, True, dblIllumFrac, True, blnNeverRises, blnNeverSets, blnValid, 0, True, 0)
                         If Not blnValid Then Exit Sub
                     End If
                 ElseIf dblIllumFrac <= dblLunarAlt And (dblLunarAlt + dblIllumFrac) / 2 <= dblMerSetPrev Then
@@ -380,6 +380,7 @@ Partial Friend Class clsHBody
                             dblT(4) = dblT(2)
                             blnNotVisible = True
                         Else
+                            blnNotVisible = False
                             dblPErr(0) = HBProbVis(strHBody, dblLunarAlt, blnValid)
                             If Not blnValid Then Exit Sub
                             ' When the probability at rise already reaches 0.08, the rise time

@@ -1,5 +1,5 @@
 ' The astronomy data resources, read and evaluated by the program's own classes (Meeus,
-' Astronomical Algorithms, examples 25.a, 32.a and 47.a).
+' Astronomical Algorithms, examples 25.a, 32.a, 45.a and 47.a).
 Public Class AstronomyTests
 
     Private Shared Function FixFromJDE(ByVal dblJDE As Double) As Double
@@ -37,6 +37,40 @@ Public Class AstronomyTests
         Dim blnRefrValid, blnValid As Boolean
         Assert.InRange(New clsHBody().Refract(10, True, udtWeather, blnRefrValid, blnValid) * 60, 5.5, 5.7)
         Assert.True(blnValid)
+    End Sub
+
+    <Fact>
+    Public Sub SaturnMagnitudeWithItsRings()
+        ' On 16 December 1992 at 0h TD the ring tilt B is 16.442 degrees, and the Saturnicentric
+        ' longitudes of the Sun and the Earth differ by 4.198 degrees. The distances are the
+        ' program's own, from the elongation and the phase angle.
+        Dim dblFix As Double = FixFromJDE(2448972.5)
+        Dim udtSaturn As Main.HBody
+        Dim blnValid As Boolean
+        Dim objHBody As New clsHBody
+        objHBody.TrueHBody("Saturn", dblFix, udtSaturn, blnValid)
+        Dim dblRad As Double = Math.PI / 180
+        Dim dblPhaseAngle As Double = Math.Acos(2 * udtSaturn.Phase - 1)
+        Dim dblSunDistance As Double = Math.Sin(udtSaturn.ElongationTopo * dblRad) * udtSaturn.DistanceTopo / Math.Sin(Math.PI - udtSaturn.ElongationTopo * dblRad - dblPhaseAngle)
+        Dim dblSinB As Double = Math.Sin(16.442 * dblRad)
+        Dim dblExpected As Double = -8.68 + 5 * Math.Log10(dblSunDistance * udtSaturn.DistanceTopo / 149597870.0 / 149597870.0) + 0.044 * 4.198 - 2.6 * dblSinB + 1.25 * dblSinB * dblSinB
+        Assert.InRange(objHBody.Magnitude("Saturn", udtSaturn, dblFix, blnValid, 0, 0), dblExpected - 0.003, dblExpected + 0.003)
+        Assert.True(blnValid)
+    End Sub
+
+    <Fact>
+    Public Sub MoonTransitAtTheFullMoonOfJanuary2024()
+        ' The transit Meridian finds for Jerusalem on 25 January 2024 (day 738910) is where the
+        ' Moon's hour angle is nought.
+        MainWindowTests.StartedMainWindow()
+        Dim dblTransit As Double
+        Dim blnValid As Boolean
+        Dim objHBody As New clsHBody
+        objHBody.Meridian("Moon", 738910, 0, dblTransit, blnValid, 0)
+        Dim udtMoon As Main.HBody
+        objHBody.TrueHBody("Moon", dblTransit, udtMoon, blnValid)
+        Assert.True(blnValid)
+        Assert.InRange((New clsLST().FixToLST(dblTransit, False, blnValid) - udtMoon.RATopo + 540) Mod 360 - 180, -1, 1)
     End Sub
 
     <Fact>

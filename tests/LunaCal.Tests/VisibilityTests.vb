@@ -26,13 +26,16 @@ Public Class VisibilityTests
         Return New clsMoon().FirstVisible(strBody, Main.dblDate + Main.dblTime, False, True, False)
     End Function
 
-    ' Visibility's window for the body on the input date, as FirstVisible computed it.
+    ' Visibility's window for the body on the input date, as FirstVisible computed it. The body
+    ' is visible, whatever the flag held before, as after a body out of sight.
     Private Shared Sub Window(ByVal strBody As String, ByVal dblT() As Double, ByRef blnEvening As Boolean, ByRef blnNeverSets As Boolean)
-        Dim blnEasy, blnNot, blnValid, blnNeverRises As Boolean
+        Dim blnEasy, blnValid, blnNeverRises As Boolean
+        Dim blnNot As Boolean = True
         Dim dblQ, dblProb As Double
         Dim lngFix As Integer = LunaCal.My.MyProject.Forms.frmDate.ToLngDate(Main.dblDate + Main.dblTime, blnValid)
         Call New clsHBody().Visibility(strBody, lngFix, blnEvening, dblQ, dblT, blnEasy, blnNot, dblProb, blnValid, False, True, blnNeverRises, False, blnNeverSets)
         Assert.True(blnValid)
+        Assert.False(blnNot)
     End Sub
 
     Private Shared Function HhMm(ByVal dblFix As Double) As String
@@ -229,10 +232,10 @@ Public Class VisibilityTests
         ' Sirius on 11 March 2024 is hard to see in the twilight and low before it sets; through the
         ' dark evening between (dblT(1) to dblT(2)) the report calls it easy to see.
         Prepared("Sirius", 2024, 3, 11)
-        Dim strReport As String = Report("Sirius")
         Dim dblT(5) As Double
         Dim blnEvening, blnNeverSets As Boolean
         Window("Sirius", dblT, blnEvening, blnNeverSets)
+        Dim strReport As String = Report("Sirius")
         Assert.True(dblT(2) - dblT(1) > 0.25)
         Assert.Contains(" from " & HhMm(dblT(0)) & " to " & HhMm(dblT(1)) & " with difficulty, then easily until it is hard to see again from " & HhMm(dblT(2)) & " to ", strReport)
     End Sub
