@@ -323,20 +323,20 @@ ErrRtn:
 		' Rows up to the next row whose first field starts with strEndString belong to this
 		' section. That marker row is skipped afterwards, so the three sections must be read in
 		' file order with the shared line count.
-		Do While Left(strEntry(5 * intLineCount), Len(strEndString)) <> strEndString _
+		Do While Left(strEntry(4 * intLineCount), Len(strEndString)) <> strEndString _
 			And intLineCount < intNRows
 			If udtMyCriterion.intDarkness > 1 Or _
-				(strEntry(5 * intLineCount + 2) > 29 And strEntry(5 * intLineCount + 2) < 35) Then
+				(strEntry(4 * intLineCount + 2) > 29 And strEntry(4 * intLineCount + 2) < 35) Then
 				intNValid = intNValid + 1
 				ReDim Preserve udtSighting(intNValid - 1)
 				' Year, month and day come from fixed positions. For example, "2005-03-10" gives
 				' 2005, 03 and 10.
-				udtSighting(intNValid - 1).Year_Renamed = Left(strEntry(5 * intLineCount), 4)
-				udtSighting(intNValid - 1).Month_Renamed = Mid(strEntry(5 * intLineCount), 6, 2)
-				udtSighting(intNValid - 1).Day_Renamed = Mid(strEntry(5 * intLineCount), 9, 2)
-				udtSighting(intNValid - 1).Longitude = strEntry(5 * intLineCount + 1)
-				udtSighting(intNValid - 1).Latitude = strEntry(5 * intLineCount + 2)
-				udtSighting(intNValid - 1).Height = strEntry(5 * intLineCount + 3)
+				udtSighting(intNValid - 1).Year_Renamed = Left(strEntry(4 * intLineCount), 4)
+				udtSighting(intNValid - 1).Month_Renamed = Mid(strEntry(4 * intLineCount), 6, 2)
+				udtSighting(intNValid - 1).Day_Renamed = Mid(strEntry(4 * intLineCount), 9, 2)
+				udtSighting(intNValid - 1).Longitude = strEntry(4 * intLineCount + 1)
+				udtSighting(intNValid - 1).Latitude = strEntry(4 * intLineCount + 2)
+				udtSighting(intNValid - 1).Height = strEntry(4 * intLineCount + 3)
 			End If
 
 			intLineCount = intLineCount + 1

@@ -464,9 +464,7 @@ Partial Friend Class clsMoon
                         End If
                         If blnError And blnValid Then
                             udtVisibilitySave(1).blnUpdated = False
-                            ' CInt here rounds to the nearest whole number, while the other calls
-                            ' floor with Int first. So 100.6 gives 101 here and 100 elsewhere.
-                            Call MoonSight.Visibility("Moon", CInt(dblDate + 0.5 - udtLocation.dblLongitude / 360), udtAnalyze.blnEvening, _
+                            Call MoonSight.Visibility("Moon", CInt(Int(dblDate + 0.5 - udtLocation.dblLongitude / 360)), udtAnalyze.blnEvening, _
                                                 dblLimObs, t0Arr, blnVisFirst, blnVisLast, dblPhase1, blnError, True, True, False, False, False)
                             ' The Moon is evaluated at t0Arr(2), as returned by Visibility.
                             Call MoonSight.TrueHBody("Moon", t0Arr(2), MoonTopo, blnError)

@@ -115,6 +115,10 @@ Public Class ResearchToolsTests
         Assert.Equal({"728", "728", "10"}, strRows.Select(Function(r) r(9)))
         Assert.Empty(Analyze(False, 1, 0, 7))
         Assert.StartsWith("Old Three,", IO.File.ReadAllLines("Output.txt")(1))
+        ' Criterion 1 (phase) west of Greenwich: a record not seen is taken on its own date.
+        IO.File.WriteAllText("Old_Sightings.txt", "West,N,,-73.97,40.78,40,,09/03/2024,-5,,N,,Y,N,N,N,,,,,j,k,l" & vbCrLf)
+        Assert.Empty(Analyze(False, 1, 1, 3))
+        Assert.InRange(CDbl(IO.File.ReadAllLines("Output.txt")(1).Split({", "}, StringSplitOptions.None)(2)), 0.01, 0.03)
     End Sub
 
     <Fact>
@@ -176,10 +180,10 @@ Public Class ResearchToolsTests
     ' Seen, not seen and optical crescents at Jerusalem; then the sightings whose first-sighting
     ' time is given (A and B, and any strMoreRows) are regressed. Returns the fit's seven values.
     Private Shared Function FitSightings(Optional ByVal strMoreRows As String = "") As Dictionary(Of String, Double)
-        ' limsightings.txt: five fields a line (date, longitude, latitude, height, note).
+        ' limsightings.txt: four fields a line (date, longitude, latitude, height).
         IO.File.WriteAllText("limsightings.txt", String.Join(vbCrLf, {"Seen", "2024-04-09", "2024-08-05", "2024-09-04", "2024-10-04", "2024-11-03",
             "Not Seen", "2024-03-10", "2024-04-08", "2024-10-03", "Optical", "2024-05-08", "2024-07-06", "End"}.Select(
-            Function(x) x & If(x.StartsWith("2"), ",35.23,31.78,728,", ",,,,"))) & vbCrLf)
+            Function(x) x & If(x.StartsWith("2"), ",35.23,31.78,728", ",,,"))) & vbCrLf)
         IO.File.WriteAllText("Sightings.txt",
             "A,N,,35.23,31.78,728,,09/04/2024,3,,Y,19:25,Y,N,N,19:50,Y,N,N,N,,," & vbCrLf &
             "B,N,,35.23,31.78,728,,04/10/2024,3,,Y,18:35,Y,N,N,19:00,Y,N,N,N,,," & vbCrLf &
