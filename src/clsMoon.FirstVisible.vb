@@ -745,7 +745,7 @@ Partial Friend Class clsMoon
                         If blnRising Then
                             FirstVisible = FirstVisible & strBehind(1) & strTexts(1066 + intLanguage) & strAltPhys(1) & " (" & strAltRefr(1) & strTexts(1068 + intLanguage) & vbCrLf & vbCrLf
                         Else
-                            FirstVisible = FirstVisible & strBehind(1) & strTexts(1066 + intLanguage) & strAltPhys(1) & " (" & strAltRefr(1) & strTexts(1068 + intLanguage) & vbCrLf & vbCrLf
+                            FirstVisible = FirstVisible & strBehind(1) & strTexts(1072 + intLanguage) & strAltPhys(1) & " (" & strAltRefr(1) & strTexts(1068 + intLanguage) & vbCrLf & vbCrLf
                         End If
 
                         If strBody = "Moon" Then

@@ -116,7 +116,7 @@ Friend Class frmGraph
 		bln24Hr = udtGraph.blnMode
 		udtGraph.blnMode = True
 
-		Call DrawLine(udtObj(bcv).MAZ, udtObj(bcv).MAL, dblYMin, dblYMax, dblMin, dblMax, dblXRangeMin, dblXRangeMax, dblYRangeMin, dblYRangeMax, udtObj(bcv).intN, udtObj(bcv).MAZ, "", blnEvening, intTickLength, 1)
+		Call DrawLine(udtObj(bcv).MAZ, udtObj(bcv).MAL, dblYMin, dblYMax, dblMin, dblMax, dblXRangeMin, dblXRangeMax, dblYRangeMin, dblYRangeMax, udtObj(bcv).intN, udtObj(bcv).dblT, "", blnEvening, intTickLength, intStep)
 		udtGraph.blnMode = bln24Hr
 
 	End Sub
